@@ -1,0 +1,13 @@
+Namespace My
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.IdeaAI2025.Settings
+            Get
+                Return Global.IdeaAI2025.Settings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
