@@ -3,20 +3,17 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.FileSystem
 Imports Microsoft.VisualBasic.Interaction
-Namespace PridaRix
+Namespace IdeaAI2025
 
 Partial Module MainAndSub
-    Public gintUsers As Integer '利用者の人数
     Public gstrUserID As String '利用者のcode
     Public GStrUSERLicence As String 'ライセンスの種類
     Public gstrUserName As String 'ユーザー名（英）
     Public gstrUserCName As String 'ユーザー名（漢字）
-    Public TranTBL() As Integer
     Public Lslist() As Integer
     Public gstrCSVReg As String 'CSVファイルの登録済みファイル
     Public gstrPrtReg As String '印刷の登録済みファイル
 
-    Public gstrLastFile As String '最後のファイルを記録
 
     Public gintSTANI As Integer
     Public gstrSNAME As String
@@ -41,7 +38,6 @@ Partial Module MainAndSub
     Public gintDisp2 As Integer '２画の表示
     Public VoiceGuideEnabled As Boolean = True
 
-    Public ForceCloseAll As Boolean = False
 
     ''' <summary>
     ''' Steps through the guide messages 1 to gintGuideFLG, one per call. For example, with
@@ -92,7 +88,7 @@ Partial Module MainAndSub
             For wlngT = 1 To gintTeach
                 For wlngD = 1 To gintDay
                     For wlngH = 1 To gintHour
-                        Select Case fintLjikanT(InTeach2020(wlngT).DDHH(wlngD)(wlngH), wlngT)
+                        Select Case fintLjikanT(InTeach2020(wlngT).DDHH(wlngD, wlngH), wlngT)
                             Case 1
                                 Tjikan(wlngT, 1) = Tjikan(wlngT, 1) + 1
                                 Tjikan(wlngT, 0) = Tjikan(wlngT, 0) + 1

@@ -1,4 +1,4 @@
-Namespace PridaRix
+Namespace IdeaAI2025
 ''' <summary>
 ''' Chain search for moving a lesson. When the target slot is taken, the lessons in it are lifted
 ''' out and searched for new slots, recursively. Results are counted in the TENAOSI counters, and
