@@ -5,7 +5,7 @@ Namespace IdeaAI2025
 ''' Placing and lifting one run of a lesson or elective group, the list of unplaced lessons
 ''' (NOKORI) and the learning run's time limit.
 ''' </summary>
-Public Module AIgogo
+Partial Public Module AIgogo
     ''' <summary>One unplaced run. NOKORI(0).intNum holds the count.</summary>
     Public Structure tblNOKORI
         Public intNum, intC, intR, intL, intT As Integer
@@ -26,9 +26,6 @@ Public Module AIgogo
     End Sub
 
     Public Sub sJOutTujyo2(ByVal intNum As Integer, ByVal intJnum As Integer, ByVal intLEN As Integer, ByVal intDD As Integer, ByRef intHH As Integer)
-    End Sub
-
-    Public Sub sJSLHRsetALL()
     End Sub
 End Module
 

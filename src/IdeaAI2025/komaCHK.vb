@@ -11,10 +11,4 @@ Public Module komaCHK
         Return 0
     End Function
 End Module
-
-''' <summary>The simple lesson set-up per grade that frmTestV shows.</summary>
-Public Module JKantan
-    Public Sub Set_tNen()
-    End Sub
-End Module
 End Namespace

@@ -5,7 +5,7 @@ Namespace IdeaAI2025
 ''' The main window (MDI container) with the program's menus. It holds the entry point: Main runs
 ''' the message loop on this window, and its Load handler runs MainAndSub.Main.
 ''' </summary>
-Public Class MainForm
+Partial Public Class MainForm
     Inherits Form
 
     Private Shared _instance As MainForm
@@ -84,15 +84,6 @@ Public Class MainForm
 
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         MainAndSub.Main()
-    End Sub
-
-    Public Sub menuSaveAs_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuSaveAs.Click
-    End Sub
-
-    Public Sub MRecent_Click(ByVal sender As Object, ByVal e As EventArgs)
-    End Sub
-
-    Public Sub MRecent_Keydown(ByVal sender As Object, ByVal e As KeyEventArgs)
     End Sub
 
     Private Sub menuLearn_Click(sender As Object, e As EventArgs) Handles menuLearn.Click

@@ -101,7 +101,19 @@ End Class
 
 Public Class frmClassA
     Inherits SingleForm(Of frmClassA)
-    Public Picture1(0) As PictureBox
+    Private ReadOnly _pictures As New List(Of PictureBox)
+
+    ''' <summary>One picture per class; made as the class numbers grow.</summary>
+    Public ReadOnly Property Picture1(ByVal i As Integer) As PictureBox
+        Get
+            Do While _pictures.Count <= i
+                Dim p As New PictureBox With {.Name = "Picture1_" & _pictures.Count, .Size = New Size(120, 90), .Visible = False}
+                _pictures.Add(p)
+                Controls.Add(p)
+            Loop
+            Return _pictures(i)
+        End Get
+    End Property
     Public _Command3_1 As New Button With {.Text = "↑"}
 
     Public Sub New()
