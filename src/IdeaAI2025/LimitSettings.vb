@@ -201,6 +201,22 @@ Public Module LimitSettings
         Return 0
     End Function
 
+    ''' <summary>A lesson / group with the keys sJSSETALL needs to place it (as NOKORI lists it).</summary>
+    Friend Function fBolCanPlace(ByVal sj As Integer, ByVal i As Integer) As Boolean
+        If sj = 1 Then
+            With Define.ClassSlots(i).CRLT(0)
+                Return Not (.intC = 0 OrElse (.intR = 0 AndAlso gSPFlg2 < 5) OrElse .intL = 0 OrElse (.intT = 0 AndAlso gSPFlg < 5))
+            End With
+        End If
+        If Define.Sentaku(i).intCRLTMAX <= 0 Then Return False
+        For m As Integer = 1 To Define.Sentaku(i).intCRLTMAX
+            With Define.Sentaku(i).CRLT(m)
+                If .intC = 0 OrElse (.intR = 0 AndAlso gSPFlg2 = 0) OrElse .intL = 0 OrElse (.intT = 0 AndAlso gSPFlg = 0) Then Return False
+            End With
+        Next
+        Return True
+    End Function
+
     ''' <summary>Entries of a lesson or group sharing the run number jnum.</summary>
     Friend Function fRunLen(ByVal sj As Integer, ByVal num As Integer, ByVal jnum As Integer) As Integer
         Dim wkJ As Define2.TblAllJYUGYO = If(sj = 1, Define.ClassSlots(num), Define.Sentaku(num))
@@ -401,7 +417,7 @@ Public Module LimitSettings
         Dim i As Integer, e As Integer, m As Integer
         Define.gintNOKORIJugyo = 0 : Define.gintNOKORISentaku = 0
         For i = 1 To Define.gintJyugyo
-            If Define.ClassSlots(i).CRLT(0).intC = 0 Then Continue For
+            If Not fBolCanPlace(1, i) Then Continue For
             For e = 1 To Define.ClassSlots(i).numMAX
                 If Define.ClassSlots(i).intNKJH(e).intKnum = Define.ClassSlots(i).intNKJH(e).intJnum AndAlso Define.ClassSlots(i).intDnum(e) = 0 Then
                     Define.gintNOKORIJugyo += 1
@@ -410,7 +426,7 @@ Public Module LimitSettings
             Next
         Next
         For i = 1 To Define.gintSJyugyo
-            If Define.Sentaku(i).intCRLTMAX = 0 Then Continue For
+            If Not fBolCanPlace(2, i) Then Continue For
             For e = 1 To Define.Sentaku(i).numMAX
                 If Define.Sentaku(i).intNKJH(e).intKnum = Define.Sentaku(i).intNKJH(e).intJnum AndAlso Define.Sentaku(i).intDnum(e) = 0 Then
                     Define.gintNOKORISentaku += 1

@@ -111,7 +111,7 @@ Public Module TENAOSI
         Dim i As Integer, e As Integer
         If Define.gintShiteFLG = 3 Then
             For i = 1 To Define.gintSJyugyo
-                If Define.Sentaku(i).intCRLTMAX > 0 Then
+                If LimitSettings.fBolCanPlace(2, i) Then
                     For e = 1 To Define.Sentaku(i).numMAX
                         If Define.Sentaku(i).intNKJH(e).intKnum = Define.Sentaku(i).intNKJH(e).intJnum AndAlso Define.Sentaku(i).intDnum(e) = 0 Then
                             lst.Add(fTenaOf(2, i, e))
@@ -121,7 +121,7 @@ Public Module TENAOSI
             Next
         ElseIf Define.gintShiteFLG = 0 Then
             For i = 1 To Define.gintJyugyo
-                If Define.ClassSlots(i).CRLT(0).intC > 0 Then
+                If LimitSettings.fBolCanPlace(1, i) Then
                     For e = 1 To Define.ClassSlots(i).numMAX
                         If Define.ClassSlots(i).intNKJH(e).intKnum = Define.ClassSlots(i).intNKJH(e).intJnum AndAlso Define.ClassSlots(i).intDnum(e) = 0 Then
                             lst.Add(fTenaOf(1, i, e))
