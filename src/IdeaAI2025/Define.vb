@@ -122,9 +122,12 @@ Public Module Define
         Return c
     End Function
 
+    ' The InitTb* procedures make each element of the array ready for use: an element already
+    ' in use keeps its data (subMakeClassRoom and subMakeClassRoomTK call them after ReDim
+    ' Preserve to keep the classes already built), a fresh one gets its Initialize.
     Public Sub InitTbClass(ByVal arr() As tblClass)
         For i As Integer = 0 To arr.Length - 1
-            arr(i).Initialize()
+            If arr(i).iOPT.iNM Is Nothing Then arr(i).Initialize()
         Next
     End Sub
 
@@ -138,7 +141,7 @@ Public Module Define
 
     Public Sub InitTbJYUGYO(ByVal arr() As Define2.TblAllJYUGYO)
         For i As Integer = 0 To arr.Length - 1
-            arr(i).Initialize()
+            If arr(i).CRLT Is Nothing Then arr(i).Initialize()
         Next
     End Sub
 
@@ -148,14 +151,22 @@ Public Module Define
 
     Public Sub InitTbINand2(ByVal arr() As InputRecord)
         For i As Integer = 0 To arr.Length - 1
-            arr(i).Initialize()
+            If arr(i).DDHH Is Nothing Then arr(i).Initialize()
         Next
     End Sub
 End Module
 End Namespace
 Namespace IdeaAI2025
 Partial Module MainAndSub
+    ''' <summary>School type name of GintGakkoFLG / intSchool 1 to 5 (SYOU..DAIG); "" otherwise.</summary>
     Public Function GakkoFLG_from_Int(ByVal intSchool As Integer) As String
+        Select Case intSchool
+            Case 1 : Return "小学校"
+            Case 2 : Return "中学校"
+            Case 3 : Return "高等学校"
+            Case 4 : Return "短期大学"
+            Case 5 : Return "大学"
+        End Select
         Return ""
     End Function
 

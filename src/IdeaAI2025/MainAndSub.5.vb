@@ -173,22 +173,24 @@ ByVal sOPT As String, ByVal FDflg As Integer)
     End Sub
 
     Sub SentakuEditAt(ByVal CRLT As Define2.ClassRoomSlot)
-        Dim iJugyo As Integer, Jidx As Integer
+        Dim iJugyo As Integer, Jidx As Integer, S As Define2.TblAllJYUGYO
         Dim A As New List(Of Define2.TblAllJYUGYO)(Define.Sentaku)
         ' The For bound is read once. Lowering gintSJyugyo inside the loop does not shorten it.
         For iJugyo = 1 To gintSJyugyo
-            Jidx = A.IndexOf(Define.Sentaku(iJugyo))
+            ' A's indexes shift after each removal, so the group is found at Jidx. A(Jidx) is a
+            ' copy: RemoveCRLT works on S, which is written back to A.
+            Jidx = A.IndexOf(Define.Sentaku(iJugyo)) : S = A(Jidx)
             ' Results of RemoveCRLT: -2 leaves the entry, -1 re-initialises it, 0 drops it from
             ' the list, and a positive value keeps it.
-            Select Case A(iJugyo).RemoveCRLT(CRLT)
+            Select Case S.RemoveCRLT(CRLT)
                 Case -2
                     Continue For
                 Case -1
-                    Define.Sentaku(iJugyo).Initialize()
+                    Define.Sentaku(iJugyo).Initialize() : A(Jidx) = Define.Sentaku(iJugyo)
                 Case 0
                     sItteS(iJugyo) : A.Remove(Define.Sentaku(iJugyo)) : gintSJyugyo -= 1
                 Case Is > 0
-                    sItteS(iJugyo)
+                    sItteS(iJugyo) : A(Jidx) = S
             End Select
         Next
         Define.Sentaku = A.ToArray
