@@ -135,11 +135,13 @@ Public Class ModelTests
     <Fact>
     Public Sub RemovingWhatNamesAClassRoomSubjectOrTeacher()
         Week()
-        ' Group 1 holds only class 2 and is dropped; the next group loses its class-2 entry.
-        Sentaku = {Grp(0), Grp(1, Slot(2, 2, 1, 2, "○")), Sentaku(1), Sentaku(2), Grp(0)}
-        gintSJyugyo = 3
+        ' Group 1 holds only class 2 and is dropped; the next group loses its class-2 entry; a
+        ' group without a CRLT table is re-initialised.
+        Sentaku = {Grp(0), Grp(1, Slot(2, 2, 1, 2, "○")), Sentaku(1), Sentaku(2), New TblAllJYUGYO, Grp(0)}
+        gintSJyugyo = 4
         MainAndSub.SentakuEditAt(Slot(2, 0, 0, 0))
-        Assert.Equal(2, gintSJyugyo)
+        Assert.Equal(3, gintSJyugyo)
+        Assert.NotNull(Sentaku(3).CRLT)
         Assert.Equal({1, 2}, {Sentaku(1).intCRLTMAX, Sentaku(1).numMAX})
         Assert.Equal("1,1,3,1", CRLTOf(Sentaku(1).CRLT(1)))
         Assert.Equal("3,3,2,3", CRLTOf(Sentaku(2).CRLT(1)))
