@@ -372,8 +372,8 @@ Public Module LimitSettings
     End Function
 
     ''' <summary>
-    ''' After SentakuEditAt: the groups left start the next run afresh (no learnt difficulty, no
-    ''' remembered positions, CRLT count matching the entries still there).
+    ''' After SentakuEditAt: what the chain search learnt about the groups (difficulty, the run it
+    ''' marked, remembered positions) belongs to their old make-up, so the next run starts afresh.
     ''' </summary>
     Public Sub AllSJ_PrepareAI()
         On Error Resume Next
@@ -382,10 +382,6 @@ Public Module LimitSettings
             Define.Sentaku(i).intPRjnum = 0
             If Define.Sentaku(i).WK_Dnum IsNot Nothing Then Array.Clear(Define.Sentaku(i).WK_Dnum, 0, Define.Sentaku(i).WK_Dnum.Length)
             If Define.Sentaku(i).WK_Hnum IsNot Nothing Then Array.Clear(Define.Sentaku(i).WK_Hnum, 0, Define.Sentaku(i).WK_Hnum.Length)
-            Do While Define.Sentaku(i).intCRLTMAX > 0 AndAlso Define.Sentaku(i).CRLT(Define.Sentaku(i).intCRLTMAX).intC = 0 AndAlso
-                Define.Sentaku(i).CRLT(Define.Sentaku(i).intCRLTMAX).intL = 0 AndAlso Define.Sentaku(i).CRLT(Define.Sentaku(i).intCRLTMAX).intT = 0
-                Define.Sentaku(i).intCRLTMAX -= 1
-            Loop
         Next
     End Sub
 
