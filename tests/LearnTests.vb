@@ -68,6 +68,21 @@ Public Class LearnTests
     End Sub
 
     <Fact>
+    Public Sub HomeroomTypeLessonsArePlacedFirst()
+        TT.Week(2, 2, 3)
+        Define.Lesson(2).strName = "道徳" : Define.Lesson(3).strName = "自習" : MainAndSub.GSTRLHRname = "自習"
+        Dim A = TT.Jyu(1, 1, 1, 1, 1)
+        Dim B = TT.Jyu(1, 1, 2, 2, 1, 1)
+        Dim C = TT.Jyu(2, 2, 3, 1, 1)
+        Dim D = TT.Jyu(2, 2, 3, 3, 1) : TT.Put(D, 1, 1, 1)
+        MainAndSub.sJSSETALL(False)
+        AIgogo.sJSLHRsetALL()
+        Assert.Equal({0, 1, 1, 1, 2}, {Define.ClassSlots(A).intDnum(1), Define.ClassSlots(B).intDnum(1), Define.ClassSlots(B).intHnum(1), Define.ClassSlots(B).intDnum(2), Define.ClassSlots(C).intHnum(1)})
+        Assert.Equal(1, Define.gintNOKORI)
+        MainAndSub.GSTRLHRname = ""
+    End Sub
+
+    <Fact>
     Public Sub AllOutKeepsMaskedFixedAndInTypeThreeTheRuns()
         TT.Week(3, 3, 3)
         Dim A = TT.Jyu(1, 1, 1, 1, 1) : TT.Put(A, 1, 1, 1)                   ' ordinary: cleared
