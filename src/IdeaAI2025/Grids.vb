@@ -24,7 +24,10 @@ Partial Module MainAndSub
         Call SETAllSJYUSub()
 
         '*** 残り駒（未配置の連続駒）の一覧を作り直す ***
-        ReDim NOKORI(1)
+        N = 0
+        For I = 1 To gintJyugyo : N += ClassSlots(I).numMAX : Next
+        For I = 1 To gintSJyugyo : N += Sentaku(I).numMAX : Next
+        ReDim NOKORI(N + 1)
         N = 0 : gintNOKORIJugyo = 0 : gintNOKORISentaku = 0
         For I = 1 To gintJyugyo
             With ClassSlots(I).CRLT(0)
@@ -34,7 +37,6 @@ Partial Module MainAndSub
             For J = 1 To ClassSlots(I).numMAX
                 If ClassSlots(I).intNKJH(J).intKnum = ClassSlots(I).intNKJH(J).intJnum And ClassSlots(I).intDnum(J) = 0 And ClassSlots(I).intHnum(J) = 0 Then
                     N += 1 : gintNOKORIJugyo += 1
-                    ReDim Preserve NOKORI(N + 1)
                     NOKORI(N) = fNokoriOf(ClassSlots(I), I, J, 0)
                     NOKORI(N).intSJ = 1
                 End If
@@ -58,12 +60,12 @@ Partial Module MainAndSub
                         If fbolSMaru(I, K, J) Then M = K
                     Next
                     N += 1 : gintNOKORISentaku += 1
-                    ReDim Preserve NOKORI(N + 1)
                     NOKORI(N) = fNokoriOf(Sentaku(I), I, J, M)
                     NOKORI(N).intSJ = 2
                 End If
             Next
         Next
+        ReDim Preserve NOKORI(N + 1)
         NOKORI(0).intNum = N
         If flag Then Call SsortNokori(GIntSortTypeOfNokori)
     End Sub
@@ -90,8 +92,9 @@ Partial Module MainAndSub
             Else
                 For d = 0 To GridDays()
                     For h = 0 To GridHours()
-                        grid(i).DDHH(d, h).IntNumZero = 0
-                        System.Array.Clear(grid(i).DDHH(d, h).IntNKJH_AR, 0, grid(i).DDHH(d, h).IntNKJH_AR.Length)
+                        With grid(i).DDHH(d, h)
+                            If .IntNKJH_AR Is Nothing Then .Initialize() Else .IntNumZero = 0 : System.Array.Clear(.IntNKJH_AR, 0, .IntNKJH_AR.Length)
+                        End With
                     Next
                 Next
             End If
