@@ -79,7 +79,6 @@ Public Class GridTests
     <Fact>
     Public Sub SetAllPlacesLessonsInAllFourGridsAndListsTheUnplaced()
         MakeTimetable()
-        MainAndSub.GIntSortTypeOfNokori = 3
         MainAndSub.sJSSETALL(False)
         ' lesson 1's run in class 1, room 1, 国語 and teacher 1; the fixed lesson 3 in class 2
         For Each g In {MainAndSub.InClass2020, MainAndSub.InRoom2020, MainAndSub.InLesson2020, MainAndSub.InTeach2020}
@@ -101,6 +100,14 @@ Public Class GridTests
         Assert.Equal(1, Define.gintNOKORIJugyo) : Assert.Equal(1, Define.gintNOKORISentaku)
         Assert.Equal({1, 2, 1, 3, 1, 1}, {AIgogo.NOKORI(1).intSJ, AIgogo.NOKORI(1).intNum, AIgogo.NOKORI(1).intC, AIgogo.NOKORI(1).intL, AIgogo.NOKORI(1).intT, AIgogo.NOKORI(1).intLEN})
         Assert.Equal({2, 1, 2, 1, 2}, {AIgogo.NOKORI(2).intSJ, AIgogo.NOKORI(2).intNum, AIgogo.NOKORI(2).intJnum, AIgogo.NOKORI(2).intC, AIgogo.NOKORI(2).intT})
+    End Sub
+
+    <Fact>
+    Public Sub NokoriOrderAndPeriodCounts()
+        MakeTimetable()
+        MainAndSub.GIntSortTypeOfNokori = 3
+        MainAndSub.sJSSETALL(False)
+        Assert.Equal({1, 2}, {AIgogo.NOKORI(1).intSJ, AIgogo.NOKORI(2).intSJ})
         ' flag True: ordered as NOKORITYPE asks (3 = by subject): the group (数学) before ＬＨＲ
         Dim before = AllGrids()
         MainAndSub.sJSSETALL(True)
