@@ -16,8 +16,13 @@ Partial Public Class MainForm
         End Get
     End Property
 
+    ''' <summary>
+    ''' The program's entry point. MainAndSub.Main (start-up, licence check) runs when the window
+    ''' loads; it is hooked here, so a window opened without starting the program (a test) skips it.
+    ''' </summary>
     Public Shared Sub Main()
         Application.EnableVisualStyles()
+        AddHandler MainForm.Instance.Load, AddressOf MainForm_Load
         Application.Run(MainForm.Instance)
     End Sub
 
@@ -82,7 +87,7 @@ Partial Public Class MainForm
         popC = New ContextMenuStrip : popC.Items.AddRange(New ToolStripItem() {popCPASTE, popCCUT, popCINS})
     End Sub
 
-    Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Shared Sub MainForm_Load(sender As Object, e As EventArgs)
         MainAndSub.Main()
     End Sub
 

@@ -21,6 +21,15 @@ Public Class SingleForm(Of T As {Form, New})
         Text = title
         If mdiChild Then MdiParent = MainForm.Instance
     End Sub
+
+    ''' <summary>
+    ''' Lets a disabled window close, as it does under Windows: Mono drops WM_CLOSE for a disabled
+    ''' form, and subUNLoadAll disables the windows before it closes them.
+    ''' </summary>
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        If m.Msg = &H10 AndAlso Not Enabled Then Enabled = True
+        MyBase.WndProc(m)
+    End Sub
 End Class
 
 ''' <summary>A text box whose text never holds a line break.</summary>
