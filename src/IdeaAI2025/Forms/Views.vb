@@ -58,7 +58,7 @@ Friend Module ViewText
                 If gintKihon.iNM(d, h) > 0 Then
                     cells.Add(New Point(d, h))
                     grid.Columns.Add("C" & d & "_" & h, DayLabel(d) & h)
-                    grid.Columns(grid.Columns.Count - 1).Width = 64
+                    grid.Columns(grid.Columns.Count - 1).Width = 48
                 End If
             Next
         Next
