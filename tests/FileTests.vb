@@ -45,8 +45,6 @@ Public Class FileTests
         Sentaku(1).intDnum(1) = 4 : Sentaku(1).intHnum(1) = 4 : Sentaku(1).iOPT = gintKihon.iNM.Clone
         gintOPTKamMAX = 1 : gintOPTKam(1, 1) = 1 : gintOPTKam(2, 1) = 2
         GintFileState = 1
-        ReDim InClass2020(3), InRoom2020(3), InLesson2020(3), InTeach2020(3)
-        InitTbINand2(InClass2020) : InitTbINand2(InRoom2020) : InitTbINand2(InLesson2020) : InitTbINand2(InTeach2020)
         sJSSETALL(True)
     End Sub
 
@@ -140,8 +138,8 @@ Public Class FileTests
             "H,5,6,月 火 水 木 金,1 2 3 4 5 6," & opt,
             "C,1A,1A,1-A,１年," & opt, "C,2A,2A,2-A,２年," & New String("1"c, 96),
             "L,国語,国,国語," & opt, "T,山田,山,山田," & opt,
-            "J,1,1,1,1,2,1-2 3-3," & opt,
-            "S,選択,1,5-1," & opt, "E,1,1,1,1,○", "E,2,2,1,1,○"}, Text.Encoding.UTF8)
+            "J,1,1,1,1,2,01000000" & "00000000" & "00F00000" & New String("0"c, 72),
+            "S,選択,1," & New String("0"c, 32) & "S" & New String("0"c, 63), "E,1,1,1,1,○", "E,2,2,1,1,○"}, Text.Encoding.UTF8)
         Assert.Equal(0, subGetiddFILE(Dir & "old.idd", "HCLTSJ"))
         Assert.Equal({5, 6, 2, 2, 1, 1, 1, 1}, {gintDay, gintHour, gintClass, gintRoom, gintLesson, gintTeach, gintJyugyo, gintSJyugyo})
         Assert.Equal({"水", "6"}, {gstrDay(3), gstrHour(6)})
@@ -149,14 +147,14 @@ Public Class FileTests
         Assert.Equal({90, 1, 0, 1, 1, 0}, {gintKihon.iNM(1, 1), gintKihon.iNM(1, 6), gintKihon.iNM(1, 7), gintKihon.iNM(2, 1), gintKihon.iNM(3, 1), gintKihon.iNM(6, 1)})
         Assert.Equal({"2A", "２年", "2A"}, {Class_Renamed(2).strName, Class_Renamed(2).strZoku1, Room(2).strName})
         Assert.Equal(90, Teach(1).iOPT.iNM(1, 1))
-        ' In a lesson F and S keep their codes; a group takes only the S marks (52).
-        Assert.Equal({50, 52, 1, 2}, {ClassSlots(1).iOPT(2, 1), ClassSlots(1).iOPT(3, 1), ClassSlots(1).CRLT(0).intT, ClassSlots(1).numMAX})
-        Assert.Equal({3, 3, 10}, {ClassSlots(1).intDnum(2), ClassSlots(1).intHnum(2), ClassSlots(1).intNKJH(2).intHOPT})
-        Assert.Equal({52, 1, 2, 5}, {Sentaku(1).iOPT(3, 1), Sentaku(1).iOPT(2, 1), Sentaku(1).intCRLTMAX, Sentaku(1).intDnum(1)})
+        ' A lesson sits where its string has 1-9 (ordinary) or F (fixed); a group where it has S.
+        Assert.Equal({1, 2, 10, 3, 3, 20, 2}, {ClassSlots(1).intDnum(1), ClassSlots(1).intHnum(1), ClassSlots(1).intNKJH(1).intHOPT,
+                      ClassSlots(1).intDnum(2), ClassSlots(1).intHnum(2), ClassSlots(1).intNKJH(2).intHOPT, ClassSlots(1).numMAX})
+        Assert.Equal({5, 1, 30, 2}, {Sentaku(1).intDnum(1), Sentaku(1).intHnum(1), Sentaku(1).intNKJH(1).intHOPT, Sentaku(1).intCRLTMAX})
         Assert.Equal("○", New String(Sentaku(1).CRLT(2).jFlg))
         Assert.Equal(1, InClass2020(1).DDHH(1, 2).IntNumZero)
         ' A lesson naming a teacher that does not exist: refused, nothing read.
-        File.WriteAllLines(Dir & "bad.idd", {"C,X,X,X,,0", "J,1,1,1,9,1,,0"})
+        File.WriteAllLines(Dir & "bad.idd", {"C,X,X,X,,0", "J,1,1,1,9,1,0"})
         Assert.Equal(1, subGetiddFILE(Dir & "bad.idd", "CJ"))
         Assert.Equal("1A", Class_Renamed(1).strName)
     End Sub
@@ -191,7 +189,6 @@ Public Class FileTests
         MakeTimetable()
         funPutIdeFile(Dir & "s.idex")
         GintFileState = 0 : funPutIdeFile(Dir & "k.ide")
-        MainForm.Instance.Show()
         ' What Main does after fiRegCheck for a file argument.
         For Each name In {"s.idex", "k.ide"}
             subInitTBL() : gintAIRENDO = 1

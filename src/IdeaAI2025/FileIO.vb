@@ -173,13 +173,9 @@ Partial Module MainAndSub
         Return a IsNot Nothing AndAlso count >= 0 AndAlso a.GetLength(0) > count
     End Function
 
-    ''' <summary>Sizes the day/hour tables and the grids to the tables just read, and rebuilds the grids.</summary>
+    ''' <summary>Sizes the day/hour tables to the tables just read, and rebuilds the grids.</summary>
     Private Sub subAfterFileRead()
         InitDayAndHour()
-        ReDim InClass2020(gintClass + 1) : InitTbINand2(InClass2020)
-        ReDim InRoom2020(gintRoom + 1) : InitTbINand2(InRoom2020)
-        ReDim InLesson2020(gintLesson + 1) : InitTbINand2(InLesson2020)
-        ReDim InTeach2020(gintTeach + 1) : InitTbINand2(InTeach2020)
         sJSSETALL(True)
         RefreshTenatblV_Shitei()
         gintUpdateFlg = 0
@@ -224,11 +220,11 @@ Partial Module MainAndSub
                         If f(0) = "L" Then les.Add(c)
                         If f(0) = "T" Then tea.Add(c)
                     Case "J"
-                        Dim j As TblAllJYUGYO = IddJyugyo(CInt(f(5)), f(6), f(7), False, kihon)
+                        Dim j As TblAllJYUGYO = IddJyugyo(CInt(f(5)), f(6), False)
                         j.CRLT(0).intC = CInt(f(1)) : j.CRLT(0).intR = CInt(f(2)) : j.CRLT(0).intL = CInt(f(3)) : j.CRLT(0).intT = CInt(f(4))
                         jyu.Add(j)
                     Case "S"
-                        sen.Add(IddJyugyo(CInt(f(2)), f(3), f(4), True, kihon))
+                        sen.Add(IddJyugyo(CInt(f(2)), f(3), True))
                         Dim s As TblAllJYUGYO = sen(sen.Count - 1)
                         s.strName = f(1)
                         sen(sen.Count - 1) = s
@@ -284,27 +280,31 @@ Partial Module MainAndSub
     End Function
 
     ''' <summary>
-    ''' A lesson or group of n single periods, placed as listed ("d-h d-h ..."), its options starting
-    ''' from the base grid kihon.
+    ''' A lesson or group of n single periods, placed where its option string marks them (day rows,
+    ''' hour columns, in that order). A lesson's string, read with subiddOptSet, places an ordinary
+    ''' period at 1-9 (code 1) and a fixed one at F (code 50); a group's, read with subiddOptSetS,
+    ''' places its periods at S (code 52). More marks than periods: not readable.
     ''' </summary>
-    Private Function IddJyugyo(ByVal n As Integer, ByVal places As String, ByVal sOPT As String, ByVal group As Boolean, ByVal kihon As AssignmentGrid) As TblAllJYUGYO
+    Private Function IddJyugyo(ByVal n As Integer, ByVal sOPT As String, ByVal group As Boolean) As TblAllJYUGYO
         Dim j As TblAllJYUGYO : j.Initialize()
         If n < 0 OrElse n > 32 Then Throw New InvalidDataException()
         j.numMAX = n
-        Dim p() As String = Split(Trim(places), " ")
         For e As Integer = 1 To n
             j.intNKJH(e).intJnum = e : j.intNKJH(e).intKnum = e
             j.intNKJH(e).intHOPT = If(group, 30, 10)
-            If e <= p.Length AndAlso p(e - 1) <> "" Then
-                j.intDnum(e) = CInt(Split(p(e - 1), "-")(0)) : j.intHnum(e) = CInt(Split(p(e - 1), "-")(1))
-            End If
         Next
-        j.iOPT = CType(kihon.iNM.Clone, Integer(,))
-        If group Then
-            subiddOptSetS(j.iOPT, sOPT, 1)
-        Else
-            subiddOptSet(New AssignmentGrid With {.iNM = j.iOPT}, sOPT, 1)
-        End If
+        Dim g As New AssignmentGrid(True), e2 As Integer = 0
+        If group Then subiddOptSetS(g.iNM, sOPT, 1) Else subiddOptSet(g, sOPT, 1)
+        For d As Integer = 1 To 12
+            For h As Integer = 1 To 8
+                If g.iNM(d, h) = If(group, 52, 1) OrElse (Not group AndAlso g.iNM(d, h) = 50) Then
+                    e2 += 1
+                    If e2 > n Then Throw New InvalidDataException()
+                    j.intDnum(e2) = d : j.intHnum(e2) = h
+                    If g.iNM(d, h) = 50 Then j.intNKJH(e2).intHOPT = 20
+                End If
+            Next
+        Next
         Return j
     End Function
 
