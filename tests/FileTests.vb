@@ -44,7 +44,6 @@ Public Class FileTests
         Sentaku(1).intNKJH(1) = New tblNKJH With {.intJnum = 1, .intKnum = 1, .intHOPT = 30}
         Sentaku(1).intDnum(1) = 4 : Sentaku(1).intHnum(1) = 4 : Sentaku(1).iOPT = gintKihon.iNM.Clone
         gintOPTKamMAX = 1 : gintOPTKam(1, 1) = 1 : gintOPTKam(2, 1) = 2
-        GintFileState = 1
         sJSSETALL(True)
     End Sub
 
@@ -91,7 +90,6 @@ Public Class FileTests
     <Fact>
     Public Sub SaveAsThenOpenGivesTheSameTablesAndRebuiltGrids()
         MakeTimetable()
-        Dim before = Tables()
         gstrDataPathName = Dir : gstrDataFileName = "cancel.idex"
         PressOnModal("Cancel")
         MainForm.Instance.menuSaveAs_Click(MainForm.Instance, EventArgs.Empty)
@@ -100,6 +98,7 @@ Public Class FileTests
         PressOnModal("Save")
         MainForm.Instance.menuSaveAs_Click(MainForm.Instance, EventArgs.Empty)
         Assert.True(File.Exists(Dir & "t.idex"))
+        Dim before = Tables()
         Assert.EndsWith("　t.idex", MainForm.Instance.Text)
         Assert.Equal(Dir & "t.idex", GetSetting("ideaAI2025T", "Recent", "1", ""))
 
@@ -188,7 +187,7 @@ Public Class FileTests
     Public Sub StartWithASavedFileBehindTheLicenceCheck()
         MakeTimetable()
         funPutIdeFile(Dir & "s.idex")
-        GintFileState = 0 : funPutIdeFile(Dir & "k.ide")
+        gintJyugyo = 0 : gintSJyugyo = 0 : funPutIdeFile(Dir & "k.ide")
         ' What Main does after fiRegCheck for a file argument.
         For Each name In {"s.idex", "k.ide"}
             subInitTBL() : gintAIRENDO = 1
@@ -199,7 +198,7 @@ Public Class FileTests
         Next
         Assert.True(frmAutoReport.Instance.Visible And frmTenall2.Instance.Visible And frmTestV.Instance.Visible)
         Assert.Equal(2, gintModeFLG)
-        Assert.Equal({1, 2}, {JKantan.tNenMAX, JKantan.tNen(1).intClsMAX})
-        Assert.Equal({2, 1}, {JKantan.tNen(1).intJisu(1), JKantan.tNen(1).intJisu(2)})
+        ' Without lessons the simple set-up opens on the grades: １年 with classes 1 and 2.
+        Assert.Equal({1, 1, 2, 2}, {JKantan.tNenMAX, JKantan.tNen(1).intNen, JKantan.tNen(1).intCls(1), JKantan.tNen(1).intCls(2)})
     End Sub
 End Class

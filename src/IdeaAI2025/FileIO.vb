@@ -110,6 +110,8 @@ Partial Module MainAndSub
     ''' </summary>
     Public Function funPutIdeFile(ByVal path As String) As Integer
         Try
+            ' The file state tells whether a timetable (any lesson or group) exists.
+            GintFileState = If(gintJyugyo + gintSJyugyo > 0, 1, 0)
             Dim rec As New IdeRecord With {.gintDay = gintDay, .gintHour = gintHour, .gstrDay = gstrDay, .gstrHour = gstrHour,
                 .gintKihon = gintKihon, .gintOPTKamMAX = gintOPTKamMAX, .gintOPTAfterCLMAX = gintOPTAfterCLMAX,
                 .gintOPTAfterTEMAX = gintOPTAfterTEMAX, .gintOPTKam = gintOPTKam, .gintOPTAfterCLs = gintOPTAfterCLs,
