@@ -2,13 +2,43 @@ Option Strict Off
 
 Public Class LearnTests
     Inherits TestBase
+    Implements IDisposable
 
-    ''' <summary>Runs the learning placement, answering frmLearnGo and the closing message.</summary>
-    Private Shared Sub Learn(ByVal passes As Integer, ByVal kind As Integer, ByVal seconds As Integer)
-        Define.GintOptLearns = passes : Define.GintOptLearnType = kind : AIgogo.gintSEIGEN = seconds
+    ''' <summary>The windows the learning run leaves open are closed for the next test.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        fmLOG.Instance.Close() : FrmAssistAI.Instance.Close()
+        frmTenall2.Instance.Timer1.Enabled = False
+    End Sub
+
+    ''' <summary>
+    ''' Runs the learning placement: frmLearnGo gets the passes, the kind and the time limit in its
+    ''' controls and OK, the closing message OK; timeUp spends the time as the passes begin.
+    ''' </summary>
+    Private Shared Sub Learn(ByVal passes As Integer, ByVal kind As Integer, ByVal seconds As Integer, Optional ByVal timeUp As Boolean = False)
+        Define.GintOptLearns = 1 : Define.GintOptLearnType = If(kind = 1, 2, 1) : AIgogo.gintSEIGEN = 5
         Define.gintSINTYOK = 0 : LimitSettings.GintLearnedSave = 0
-        AnswerModal(DialogResult.OK, 2)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                   If Not f.Modal Then Continue For
+                                   Dim g = TryCast(f, frmLearnGo)
+                                   If g IsNot Nothing Then
+                                       g.numLearns.Value = passes : g.optType(kind).Checked = True : g.numSeigen.Value = seconds
+                                   Else
+                                       t.Stop()
+                                   End If
+                                   f.DialogResult = DialogResult.OK : f.Close()
+                                   Exit For
+                               Next
+                           End Sub
+        Dim press As EventHandler = Sub()
+                                        If fmLOG.Instance.Text1.Text.Contains("再試行を繰り返しています") Then AIgogo.gintLIMIT = 0
+                                    End Sub
+        If timeUp Then AddHandler fmLOG.Instance.Text1.TextChanged, press
+        t.Start()
         TENAOSINEXT.MenuLearnClick()
+        RemoveHandler fmLOG.Instance.Text1.TextChanged, press
+        Assert.Equal({passes, kind, seconds}, {Define.GintOptLearns, Define.GintOptLearnType, AIgogo.gintSEIGEN})
     End Sub
 
     Private Shared Sub NoDoubleBooking()
@@ -46,17 +76,22 @@ Public Class LearnTests
         Assert.Equal(Define.ClassSlots(5).intDnum(1), Define.ClassSlots(5).intDnum(2))
     End Sub
 
-    ' 2 days × 2 periods and five periods of one lesson: with no time nothing is placed; with time
-    ' one stays, and is reported in the log and in the counts FrmAssistAI shows.
+    ' 2 days × 2 periods and five periods of one lesson: out of time, nothing is placed; else one
+    ' stays, and is reported in the log and in the counts FrmAssistAI shows.
     <Fact>
     Public Sub MenuLearnClickReportsWhatIsLeftWhenThereIsNoRoom()
         TT.Week(2, 2, 2)
         Dim A = TT.Jyu(1, 1, 1, 1, 1, 1, 1, 1, 1)
         Define2.GintLearnAnNOKORI = 1
         fmLOG.Instance.Text1.Text = ""
-        Learn(2, 3, 0)                                                       ' no time: nothing placed
-        Assert.Equal(5, Define.gintNOKORI)
+        Learn(2, 3, 60, True)                                                ' time up: nothing placed
+        Assert.Equal({5, 0}, {Define.gintNOKORI, AIgogo.gintLIMIT})
         Assert.Contains("中断されたため", fmLOG.Instance.Text1.Text)
+        Dim goOn As Boolean = True
+        Define.gintShiteFLG = 0 : TENAOSI.TenaTBLMake()
+        Assert.Equal(5, TENAOSI.TenaTBLs.Length)
+        Assert.Equal(0, LimitSettings.fTuduki2020(0, False, goOn))             ' a pass with no time left
+        Assert.False(goOn)
         Learn(2, 3, 60)
         Assert.Equal(1, Define.gintNOKORI)
         NoDoubleBooking()
