@@ -117,6 +117,25 @@ Public Class LearnTests
         MainAndSub.GSTRLHRname = ""
     End Sub
 
+    ' The best placement of a run is kept (and saved); a worse pass is replaced by it.
+    <Fact>
+    Public Sub AlwaysThisKeepsTheBestPlacement()
+        TT.Week(2, 2, 2)
+        Dim A = TT.Jyu(1, 1, 1, 1, 1, 1, 1) : TT.Put(A, 1, 1, 1) : TT.Put(A, 2, 2, 2)
+        MainAndSub.sJSSETALL(False)
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "learned-issue9.txt")
+        LimitSettings.GintLearnedSave = 1 : LimitSettings.LearnedSavePath = path : LimitSettings.BolLearnSaved = False
+        LimitSettings.AnDictionaryClear()
+        LimitSettings.AlwaysThis(0)
+        Assert.True(LimitSettings.BolLearnSaved)
+        Assert.Contains("J,1,2,2,2,10", IO.File.ReadAllText(path))
+        TENAOSINEXT.AllOut(False, True, False) : MainAndSub.sJSSETALL(False)   ' a worse pass
+        LimitSettings.AlwaysThis(0)
+        Assert.Equal({1, 1, 2, 2, 1}, {Define.ClassSlots(A).intDnum(1), Define.ClassSlots(A).intHnum(1), Define.ClassSlots(A).intDnum(2), Define.ClassSlots(A).intHnum(2), Define.gintNOKORI})
+        Assert.Equal(2, InClass2020(1).DDHH(2, 2).IntNumZero + InClass2020(1).DDHH(1, 1).IntNumZero)
+        LimitSettings.GintLearnedSave = 0 : IO.File.Delete(path)
+    End Sub
+
     <Fact>
     Public Sub AllOutKeepsMaskedFixedAndInTypeThreeTheRuns()
         TT.Week(3, 3, 3)
