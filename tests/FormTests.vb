@@ -6,7 +6,7 @@ Public Class FormTests
     Inherits TestBase
     Implements IDisposable
 
-    ' 5 days × 6 periods. Classes 1A, 1B; teachers 佐藤, 鈴木; subjects 国語, 数学, 英語.
+    ' 5 days × 6 periods. Classes 1A, 1B; one room; teachers 佐藤, 鈴木; subjects 国語, 数学, 英語.
     ' Lesson 1: 1A 国語 佐藤 on (1,1); lesson 2: 1B 数学 鈴木 on (2,3); group 1 選択A: 1A 英語 鈴木 on (3,2).
     Private Shared Sub MakeTimetable()
         Define.gintDay = 5 : Define.gintHour = 6
@@ -16,9 +16,9 @@ Public Class FormTests
                 MainAndSub.gintKihon.iNM(d, h) = 1
             Next
         Next
-        Define.gintClass = 2 : Define.gintTeach = 2 : Define.gintLesson = 3 : Define.gintRoom = 0
-        ReDim Define.Class_Renamed(2), Define.Teach(2), Define.Lesson(3), Define.Room(0)
-        Define.InitTbClass(Define.Class_Renamed) : Define.InitTbClass(Define.Teach) : Define.InitTbClass(Define.Lesson)
+        Define.gintClass = 2 : Define.gintTeach = 2 : Define.gintLesson = 3 : Define.gintRoom = 1
+        ReDim Define.Class_Renamed(2), Define.Teach(2), Define.Lesson(3), Define.Room(1)
+        Define.InitTbClass(Define.Class_Renamed) : Define.InitTbClass(Define.Teach) : Define.InitTbClass(Define.Lesson) : Define.InitTbClass(Define.Room)
         Define.Class_Renamed(1).strName = "1A" : Define.Class_Renamed(2).strName = "1B"
         Define.Teach(1).strName = "佐藤" : Define.Teach(2).strName = "鈴木"
         Define.Lesson(1).strName = "国語" : Define.Lesson(2).strName = "数学" : Define.Lesson(3).strName = "英語"
@@ -29,7 +29,7 @@ Public Class FormTests
         Define.Sentaku(1).strName = "選択A" : Define.Sentaku(1).intCRLTMAX = 1
         Lay(Define.Sentaku(1), 1, 1, 3, 2, 3, 2, 30)
         Define.Sentaku(1).CRLT(1).jFlg = "○".ToCharArray
-        ReDim MainAndSub.InClass2020(2), MainAndSub.InTeach2020(2), MainAndSub.InRoom2020(0), MainAndSub.InLesson2020(3)
+        ReDim MainAndSub.InClass2020(2), MainAndSub.InTeach2020(2), MainAndSub.InRoom2020(1), MainAndSub.InLesson2020(3)
         For Each g In {MainAndSub.InClass2020, MainAndSub.InTeach2020, MainAndSub.InRoom2020, MainAndSub.InLesson2020}
             Define.InitTbINand2(g)
         Next
@@ -39,7 +39,7 @@ Public Class FormTests
     End Sub
 
     Private Shared Sub Lay(ByRef j As Define2.TblAllJYUGYO, ByVal k As Integer, ByVal c As Integer, ByVal l As Integer, ByVal t As Integer, ByVal d As Integer, ByVal h As Integer, ByVal hopt As Integer)
-        j.CRLT(k) = New Define2.ClassRoomSlot With {.intC = c, .intL = l, .intT = t}
+        j.CRLT(k) = New Define2.ClassRoomSlot With {.intC = c, .intR = 1, .intL = l, .intT = t}
         j.numMAX = 1 : j.intDnum(1) = d : j.intHnum(1) = h
         j.intNKJH(1) = New Define2.tblNKJH With {.intJnum = 1, .intKnum = 1, .intHOPT = hopt}
     End Sub
@@ -105,6 +105,7 @@ Public Class FormTests
         For Each f In MainForm.Instance.MdiChildren
             f.Close()
         Next
+        MainForm.Instance.Hide()
         Pump()
     End Sub
 
@@ -144,7 +145,12 @@ Public Class FormTests
         MakeTimetable()
         MainAndSub.gintSSName = 1
         Open(frmClassJA.Instance, frmTeachJA.Instance, frmClassA.Instance, frmTenall2.Instance, FrmAssistAI.Instance, frmTestV.Instance)
+        Define.Class_Renamed(1).strZoku1 = "１年" : Define.Class_Renamed(2).strZoku1 = "１年"
+        JKantan.Set_tNen()
+        LimitSettings.AnCountOfTeach.Clear() : LimitSettings.AnCountOfTeach(2) = 5
         MainAndSub.sfrmPaintALL()
+        Assert.Equal({"１年", "2", "1A、1B"}, frmTestV.Instance.grd.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)).ToArray())
+        Assert.Contains("鈴木：5", FrmAssistAI.Instance.Text1.Text)
         Assert.Equal("国語", Shown(False, 1, 1, 1))
         Assert.Equal("英語", Shown(False, 1, 3, 2))
         Assert.Equal("数学", Shown(False, 2, 2, 3))

@@ -311,14 +311,31 @@ Public Class frmAutoReport
     End Sub
 End Class
 
+''' <summary>The simple lesson set-up per grade: JKantan's table (tNen), a row per grade with its classes.</summary>
 Public Class frmTestV
     Inherits SingleForm(Of frmTestV)
+    Public grd As DataGridView = NewGrid()
 
     Public Sub New()
         SetUp("授業の簡単設定", True)
+        Size = New Size(480, 260)
+        grd.RowHeadersVisible = False
+        For Each s As String In {"学年", "クラス数", "クラス"}
+            grd.Columns.Add(s, s)
+        Next
+        grd.Columns(2).Width = 260
+        Controls.Add(grd)
     End Sub
 
     Public Sub frmTestV_Paint(ByVal f As Object)
+        grd.Rows.Clear()
+        For n As Integer = 1 To JKantan.tNenMAX
+            Dim cls As New List(Of String)
+            For i As Integer = 1 To JKantan.tNen(n).intClsMAX
+                cls.Add(Trim(Class_Renamed(JKantan.tNen(n).intCls(i)).strName))
+            Next
+            grd.Rows.Add(JKantan.tNen(n).strNen, JKantan.tNen(n).intClsMAX, String.Join("、", cls))
+        Next
     End Sub
 End Class
 
