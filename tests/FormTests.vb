@@ -101,6 +101,11 @@ Public Class FormTests
         Return seen
     End Function
 
+    ' Windows other tests left open are closed before and after each test.
+    Public Sub New()
+        Dispose()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In MainForm.Instance.MdiChildren
             f.Close()
@@ -147,7 +152,11 @@ Public Class FormTests
         Open(frmClassJA.Instance, frmTeachJA.Instance, frmClassA.Instance, frmTenall2.Instance, FrmAssistAI.Instance, frmTestV.Instance)
         Define.Class_Renamed(1).strZoku1 = "１年" : Define.Class_Renamed(2).strZoku1 = "１年"
         JKantan.Set_tNen()
-        LimitSettings.AnCountOfTeach.Clear() : LimitSettings.AnCountOfTeach(2) = 5
+        For Each dic In {LimitSettings.AnCountOfClass, LimitSettings.AnCountOfCRLT, LimitSettings.AnCountOfGakunen, LimitSettings.AnCountOfJUGYO, LimitSettings.AnCountOfSentaku, LimitSettings.AnCountOfTeach, LimitSettings.AnCountOfYohbi}
+            dic.Clear()
+        Next
+        LimitSettings.AnCountOfTeach(2) = 5
+        TENAOSI.TenaTBLs = {}
         MainAndSub.sfrmPaintALL()
         Assert.Equal({"１年", "2", "1A、1B"}, frmTestV.Instance.grd.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)).ToArray())
         Assert.Contains("鈴木：5", FrmAssistAI.Instance.Text1.Text)

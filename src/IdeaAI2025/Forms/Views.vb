@@ -188,12 +188,12 @@ End Class
 ''' <summary>The learning run's choices: passes, kind and time limit.</summary>
 Public Class frmLearnGo
     Inherits SingleForm(Of frmLearnGo)
-    Public numLearns As New NumericUpDown With {.Minimum = 1, .Maximum = 9999, .Location = New Point(150, 10)}
+    Public numLearns As New NumericUpDown With {.Minimum = 0, .Maximum = 9999, .Location = New Point(150, 10)}
     Public optType() As RadioButton = {Nothing,
         New RadioButton With {.Text = "すべての授業", .AutoSize = True, .Location = New Point(16, 44)},
         New RadioButton With {.Text = "選択・合同の授業", .AutoSize = True, .Location = New Point(16, 68)},
         New RadioButton With {.Text = "クラスの授業", .AutoSize = True, .Location = New Point(16, 92)}}
-    Public numSeigen As New NumericUpDown With {.Minimum = 1, .Maximum = 999999, .Location = New Point(150, 124)}
+    Public numSeigen As New NumericUpDown With {.Minimum = 0, .Maximum = 999999, .Location = New Point(150, 124)}
     Public cmdOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Location = New Point(60, 164)}
     Public cmdCancel As New Button With {.Text = "キャンセル", .DialogResult = DialogResult.Cancel, .Location = New Point(150, 164)}
 
