@@ -12,9 +12,9 @@ Public Class LearnTests
 
     ''' <summary>
     ''' Runs the learning placement: frmLearnGo gets the passes, the kind and the time limit in its
-    ''' controls and OK, the closing message OK; timeUp spends the time as the passes begin.
+    ''' controls and OK, the closing message OK.
     ''' </summary>
-    Private Shared Sub Learn(ByVal passes As Integer, ByVal kind As Integer, ByVal seconds As Integer, Optional ByVal timeUp As Boolean = False)
+    Private Shared Sub Learn(ByVal passes As Integer, ByVal kind As Integer, ByVal seconds As Integer)
         Define.GintOptLearns = 1 : Define.GintOptLearnType = If(kind = 1, 2, 1) : AIgogo.gintSEIGEN = 5
         Define.gintSINTYOK = 0 : LimitSettings.GintLearnedSave = 0
         Dim t As New Timer With {.Interval = 100}
@@ -31,13 +31,8 @@ Public Class LearnTests
                                    Exit For
                                Next
                            End Sub
-        Dim press As EventHandler = Sub()
-                                        If fmLOG.Instance.Text1.Text.Contains("再試行を繰り返しています") Then AIgogo.gintLIMIT = 0
-                                    End Sub
-        If timeUp Then AddHandler fmLOG.Instance.Text1.TextChanged, press
         t.Start()
         TENAOSINEXT.MenuLearnClick()
-        RemoveHandler fmLOG.Instance.Text1.TextChanged, press
         Assert.Equal({passes, kind, seconds}, {Define.GintOptLearns, Define.GintOptLearnType, AIgogo.gintSEIGEN})
     End Sub
 
@@ -76,7 +71,7 @@ Public Class LearnTests
         Assert.Equal(Define.ClassSlots(5).intDnum(1), Define.ClassSlots(5).intDnum(2))
     End Sub
 
-    ' 2 days × 2 periods and five periods of one lesson: out of time, nothing is placed; else one
+    ' 2 days × 2 periods and five periods of one lesson: with no time nothing is placed; else one
     ' stays, and is reported in the log and in the counts FrmAssistAI shows.
     <Fact>
     Public Sub MenuLearnClickReportsWhatIsLeftWhenThereIsNoRoom()
@@ -84,7 +79,7 @@ Public Class LearnTests
         Dim A = TT.Jyu(1, 1, 1, 1, 1, 1, 1, 1, 1)
         Define2.GintLearnAnNOKORI = 1
         fmLOG.Instance.Text1.Text = ""
-        Learn(2, 3, 60, True)                                                ' time up: nothing placed
+        Learn(2, 3, 0)                                                       ' no time: nothing placed
         Assert.Equal({5, 0}, {Define.gintNOKORI, AIgogo.gintLIMIT})
         Assert.Contains("中断されたため", fmLOG.Instance.Text1.Text)
         Dim goOn As Boolean = True
