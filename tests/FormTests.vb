@@ -77,9 +77,12 @@ Public Class FormTests
     ''' Handles the next `times` modal windows: act runs on each (default: answer OK). Returns what
     ''' each showed (caption | message).
     ''' </summary>
+    Private Shared ReadOnly _answering As New List(Of Timer)
+
     Private Shared Function OnModal(ByVal times As Integer, Optional ByVal act As Action(Of Form) = Nothing) As List(Of String)
         Dim seen As New List(Of String)
         Dim t As New Timer With {.Interval = 150}
+        _answering.Add(t)
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                    If f.Modal AndAlso f.Visible Then
@@ -107,6 +110,9 @@ Public Class FormTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' An answer no window took must not answer the next test's window.
+        _answering.ForEach(Sub(t) t.Stop())
+        _answering.Clear()
         For Each f In MainForm.Instance.MdiChildren
             f.Close()
         Next
