@@ -188,6 +188,7 @@ Public Class FileTests
         MakeTimetable()
         funPutIdeFile(Dir & "s.idex")
         gintJyugyo = 0 : gintSJyugyo = 0 : funPutIdeFile(Dir & "k.ide")
+        MainForm.Instance.Show()
         ' What Main does after fiRegCheck for a file argument.
         For Each name In {"s.idex", "k.ide"}
             subInitTBL() : gintAIRENDO = 1
@@ -199,6 +200,6 @@ Public Class FileTests
         Assert.True(frmAutoReport.Instance.Visible And frmTenall2.Instance.Visible And frmTestV.Instance.Visible)
         Assert.Equal(2, gintModeFLG)
         ' Without lessons the simple set-up opens on the grades: １年 with classes 1 and 2.
-        Assert.Equal({1, 1, 2, 2}, {JKantan.tNenMAX, JKantan.tNen(1).intNen, JKantan.tNen(1).intCls(1), JKantan.tNen(1).intCls(2)})
+        Assert.Equal({1, 1, 1, 2}, {JKantan.tNenMAX, JKantan.tNen(1).intNen, JKantan.tNen(1).intCls(1), JKantan.tNen(1).intCls(2)})
     End Sub
 End Class
