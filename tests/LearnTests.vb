@@ -118,12 +118,14 @@ Public Class LearnTests
         TT.Week(2, 2, 2)
         Dim A = TT.Jyu(1, 1, 1, 1, 1, 1, 1) : TT.Put(A, 1, 1, 1) : TT.Put(A, 2, 2, 2)
         MainAndSub.sJSSETALL(False)
-        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "learned-issue9.txt")
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "learned-issue9.idex")
         LimitSettings.GintLearnedSave = 1 : LimitSettings.LearnedSavePath = path : LimitSettings.BolLearnSaved = False
         LimitSettings.AnDictionaryClear()
         LimitSettings.AlwaysThis(0)
         Assert.True(LimitSettings.BolLearnSaved)
-        Assert.Contains("J,1,2,2,2,10", IO.File.ReadAllText(path))
+        Define.ClassSlots(A).intDnum(2) = 0
+        Assert.Equal(0, MainAndSub.funGetIdeFile(path))                       ' a timetable file
+        Assert.Equal(2, Define.ClassSlots(A).intDnum(2))
         TENAOSINEXT.AllOut(False, True, False) : MainAndSub.sJSSETALL(False)   ' a worse pass
         LimitSettings.AlwaysThis(0)
         Assert.Equal({1, 1, 2, 2, 1}, {Define.ClassSlots(A).intDnum(1), Define.ClassSlots(A).intHnum(1), Define.ClassSlots(A).intDnum(2), Define.ClassSlots(A).intHnum(2), Define.gintNOKORI})

@@ -473,12 +473,11 @@ Public Module LimitSettings
             BestJD = fTake(Define.ClassSlots, Define.gintJyugyo, True) : BestJH = fTake(Define.ClassSlots, Define.gintJyugyo, False)
             BestSD = fTake(Define.Sentaku, Define.gintSJyugyo, True) : BestSH = fTake(Define.Sentaku, Define.gintSJyugyo, False)
             If GintLearnedSave > 0 AndAlso LearnedSavePath <> "" Then
-                Try
-                    sWriteLearned(LearnedSavePath)
+                If MainAndSub.funPutIdeFile(LearnedSavePath) = 0 Then
                     BolLearnSaved = True
-                Catch ex As Exception
-                    fmLOG.Instance.Text1.Text &= "学習結果を保存できませんでした（" & ex.Message & "）" & vbCrLf
-                End Try
+                Else
+                    fmLOG.Instance.Text1.Text &= "学習結果を保存できませんでした（" & LearnedSavePath & "）" & vbCrLf
+                End If
             End If
         ElseIf n > BestNOKORI AndAlso BestJD.Length = Define.gintJyugyo + 1 AndAlso BestSD.Length = Define.gintSJyugyo + 1 Then
             For i As Integer = 1 To Define.gintJyugyo
@@ -499,20 +498,5 @@ Public Module LimitSettings
         Next
         Return r
     End Function
-
-    ''' <summary>The placement as text: one line per placed entry (kind J/S, number, entry, day, hour, code).</summary>
-    Private Sub sWriteLearned(ByVal path As String)
-        Dim sb As New System.Text.StringBuilder
-        sb.AppendLine("IdeaAI2025 学習結果 残り駒=" & Define.gintNOKORI)
-        For Each k As String In {"J", "S"}
-            Dim arr() As Define2.TblAllJYUGYO = If(k = "J", Define.ClassSlots, Define.Sentaku)
-            For i As Integer = 1 To If(k = "J", Define.gintJyugyo, Define.gintSJyugyo)
-                For e As Integer = 1 To arr(i).numMAX
-                    If arr(i).intDnum(e) > 0 Then sb.AppendLine(k & "," & i & "," & e & "," & arr(i).intDnum(e) & "," & arr(i).intHnum(e) & "," & arr(i).intNKJH(e).intHOPT)
-                Next
-            Next
-        Next
-        System.IO.File.WriteAllText(path, sb.ToString, System.Text.Encoding.UTF8)
-    End Sub
 End Module
 End Namespace
