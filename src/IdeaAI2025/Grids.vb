@@ -149,12 +149,15 @@ Partial Module MainAndSub
     Friend Sub sJKomaIO(ByVal I As Integer, ByVal E As Integer, ByVal D As Integer, ByVal H As Integer, ByVal bolIN As Boolean)
         Dim nk As Define2.tblNKJH = ClassSlots(I).intNKJH(E)
         nk.intNum = I
-        With ClassSlots(I).CRLT(0)
-            Call sGridIO(InClass2020, .intC, D, H, nk, bolIN)
-            Call sGridIO(InRoom2020, .intR, D, H, nk, bolIN)
-            Call sGridIO(InLesson2020, .intL, D, H, nk, bolIN)
-            Call sGridIO(InTeach2020, .intT, D, H, nk, bolIN)
-        End With
+        Call sCRLTIO(ClassSlots(I).CRLT(0), D, H, nk, bolIN)
+    End Sub
+
+    ''' <summary>One entry at (D, H) into / out of the grids of the slot's class, room, subject and teacher.</summary>
+    Private Sub sCRLTIO(ByVal slot As Define2.ClassRoomSlot, ByVal D As Integer, ByVal H As Integer, ByVal nk As Define2.tblNKJH, ByVal bolIN As Boolean)
+        Call sGridIO(InClass2020, slot.intC, D, H, nk, bolIN)
+        Call sGridIO(InRoom2020, slot.intR, D, H, nk, bolIN)
+        Call sGridIO(InLesson2020, slot.intL, D, H, nk, bolIN)
+        Call sGridIO(InTeach2020, slot.intT, D, H, nk, bolIN)
     End Sub
 
     ''' <summary>Entry E of group I at (D, H) into / out of the grids of every CRLT entry marked ○ at E.</summary>
@@ -163,14 +166,7 @@ Partial Module MainAndSub
         Dim nk As Define2.tblNKJH = Sentaku(I).intNKJH(E)
         nk.intNum = I
         For m = 1 To Sentaku(I).intCRLTMAX
-            If fbolSMaru(I, m, E) Then
-                With Sentaku(I).CRLT(m)
-                    Call sGridIO(InClass2020, .intC, D, H, nk, bolIN)
-                    Call sGridIO(InRoom2020, .intR, D, H, nk, bolIN)
-                    Call sGridIO(InLesson2020, .intL, D, H, nk, bolIN)
-                    Call sGridIO(InTeach2020, .intT, D, H, nk, bolIN)
-                End With
-            End If
+            If fbolSMaru(I, m, E) Then Call sCRLTIO(Sentaku(I).CRLT(m), D, H, nk, bolIN)
         Next
     End Sub
 

@@ -306,7 +306,7 @@ Public Module LimitSettings
                     For d As Integer = 1 To Define.gintDay
                         For h As Integer = 1 To Define.gintHour
                             If Not bolDone AndAlso grid(d)(h).RType = 0 Then
-                                sPutRun(run, d, h)
+                                TENAOSI.sTeiIN_Next(run, d, h)
                                 bolDone = True
                             End If
                         Next
@@ -329,14 +329,6 @@ Public Module LimitSettings
             intPlaced & "駒を配置しました（" & TENAOSI.TenaTBLs.Length & "駒中）" & vbCrLf
         Return intPlaced
     End Function
-
-    Private Sub sPutRun(ByVal run As TENAOSI.tblTEIAN, ByVal d As Integer, ByVal h As Integer)
-        If run.intSJ = 1 Then
-            AIgogo.sJSetTujyo(run.intNum, run.intJnum, run.intLEN, d, h, run.intKnum)
-        Else
-            AIgogo.sJSetTujyo2(run.intNum, run.intJnum, run.intLEN, d, h)
-        End If
-    End Sub
 
     ''' <summary>
     ''' Carries out the shortest complete proposal in TeNA: its chain is the nearest earlier node
@@ -366,7 +358,7 @@ Public Module LimitSettings
             End If
         Next
         For Each n As TENAOSI.tblTeNA In chain
-            sPutRun(n.Teian, n.intDD, n.intHH)
+            TENAOSI.sTeiIN_Next(n.Teian, n.intDD, n.intHH)
         Next
         Return True
     End Function

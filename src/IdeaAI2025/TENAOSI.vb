@@ -109,22 +109,14 @@ Public Module TENAOSI
     Public Sub TenaTBLMake()
         Dim lst As New List(Of TenaTBL)
         Dim i As Integer, e As Integer
-        If Define.gintShiteFLG = 3 Then
-            For i = 1 To Define.gintSJyugyo
-                If LimitSettings.fBolCanPlace(2, i) Then
-                    For e = 1 To Define.Sentaku(i).numMAX
-                        If Define.Sentaku(i).intNKJH(e).intKnum = Define.Sentaku(i).intNKJH(e).intJnum AndAlso Define.Sentaku(i).intDnum(e) = 0 Then
-                            lst.Add(fTenaOf(2, i, e))
-                        End If
-                    Next
-                End If
-            Next
-        ElseIf Define.gintShiteFLG = 0 Then
-            For i = 1 To Define.gintJyugyo
-                If LimitSettings.fBolCanPlace(1, i) Then
-                    For e = 1 To Define.ClassSlots(i).numMAX
-                        If Define.ClassSlots(i).intNKJH(e).intKnum = Define.ClassSlots(i).intNKJH(e).intJnum AndAlso Define.ClassSlots(i).intDnum(e) = 0 Then
-                            lst.Add(fTenaOf(1, i, e))
+        If Define.gintShiteFLG = 3 OrElse Define.gintShiteFLG = 0 Then
+            Dim sj As Integer = If(Define.gintShiteFLG = 3, 2, 1)
+            Dim jyu() As Define2.TblAllJYUGYO = If(sj = 2, Define.Sentaku, Define.ClassSlots)
+            For i = 1 To If(sj = 2, Define.gintSJyugyo, Define.gintJyugyo)
+                If LimitSettings.fBolCanPlace(sj, i) Then
+                    For e = 1 To jyu(i).numMAX
+                        If jyu(i).intNKJH(e).intKnum = jyu(i).intNKJH(e).intJnum AndAlso jyu(i).intDnum(e) = 0 Then
+                            lst.Add(fTenaOf(sj, i, e))
                         End If
                     Next
                 End If
