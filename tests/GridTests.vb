@@ -207,6 +207,7 @@ Public Class GridTests
         Define.Room(1) = Define.Room(2) : Define.gintRoom = 1
         Define.Teach(1) = Define.Teach(2) : Define.gintTeach = 1
         Define.Lesson(1) = Define.Lesson(2) : Define.Lesson(2) = Define.Lesson(3) : Define.gintLesson = 2
+        Define.Class_Renamed(1).intRoom = 2 : Define.Lesson(1).intRoom = 2
         MainAndSub.gintOPTKamMAX = 1 : MainAndSub.gintOPTKam(1, 1) = -3 : MainAndSub.gintOPTKam(2, 1) = 1 : MainAndSub.gintOPTKam(3, 1) = 9
         MainAndSub.ReNumClass() : MainAndSub.ReNumRoom() : MainAndSub.ReNumTeach()
         MainAndSub.VerifyOPTs_Lessons()
@@ -217,6 +218,8 @@ Public Class GridTests
         Assert.Equal({0, 1, 1, 1}, {Define.Sentaku(1).CRLT(1).intC, Define.Sentaku(1).CRLT(2).intC, Define.Sentaku(1).CRLT(1).intL, Define.Sentaku(1).CRLT(1).intT})
         Assert.Equal({-2, 0, 0}, {MainAndSub.gintOPTKam(1, 1), MainAndSub.gintOPTKam(2, 1), MainAndSub.gintOPTKam(3, 1)})
         Assert.Equal(1, Define.Class_Renamed(1).intNum)
+        ' The homeroom and the subject's room follow room 2 to 1.
+        Assert.Equal({1, 1}, {Define.Class_Renamed(1).intRoom, Define.Lesson(1).intRoom})
         Assert.Equal("3:1:20", Cell(MainAndSub.InClass2020, 1, 2, 3))
         Assert.Equal("3:1:20", Cell(MainAndSub.InTeach2020, 1, 2, 3))
         Assert.Equal("", Cell(MainAndSub.InClass2020, 1, 1, 1))

@@ -83,10 +83,10 @@ Public Class ModelTests
 
     <Fact>
     Public Sub MakingClassesAndRoomsKeepsThoseBuiltAndColoursThem()
-        MainAndSub.GintNEN_MAX = 6 : MainAndSub.GintGakkoFLG = 1
+        MainAndSub.GintGakkoFLG = 1
         MainAndSub.subMakeClassRoom(2, 2, "-", 1, 1, False)
         Assert.Equal({4, 4}, {gintClass, gintRoom})
-        Assert.Equal({"2-1", "21", "２年"}, {Class_Renamed(3).strName, Class_Renamed(3).strName2, Class_Renamed(3).strZoku1})
+        Assert.Equal({"2-1", "21", "１年", "２年"}, {Class_Renamed(3).strName, Class_Renamed(3).strName2, Class_Renamed(1).strZoku1, Class_Renamed(3).strZoku1})
         Assert.Equal("2-2", Room(4).strName) : Assert.Equal(1, Room(4).intSchool)
         MainAndSub.subMakeClassRoom(1, 1, "年", 2, 4, False, False)
         MainAndSub.subMakeClassRoomTK(0, 1, "", 1, 1, False)
@@ -198,9 +198,18 @@ Public Class ModelTests
         Dim KN As Integer = 2 : JJ = 2
         Assert.Equal(0, MainAndSub.fJSplit2(JJ, KN))
         Assert.Equal({6, 4, 1, 3, 1}, {JJ, ClassSlots(6).intDnum(1), ClassSlots(2).numMAX, ClassSlots(2).intDnum(1), ClassSlots(2).intNKJH(1).intJnum})
+        ' A single, a 2-period run placed at (2,1)-(2,2), a single: after the first leaves, the
+        ' last single is a run of its own at entry 3 and stays in the remaining list.
+        ClassSlots(3) = Lsn(Slot(3, 3, 3, 3), 1, 2, 2, 4)
+        ClassSlots(3).intDnum(2) = 2 : ClassSlots(3).intHnum(2) = 1 : ClassSlots(3).intDnum(3) = 2 : ClassSlots(3).intHnum(3) = 2
+        KN = 1 : JJ = 3
+        Assert.Equal(0, MainAndSub.fJSplit2(JJ, KN))
+        Assert.Equal({1, 1, 3}, {ClassSlots(3).intNKJH(1).intJnum, ClassSlots(3).intNKJH(2).intJnum, ClassSlots(3).intNKJH(3).intJnum})
+        MainAndSub.sJSSETALL(False)
+        Assert.Contains(AIgogo.NOKORI, Function(n) n.intSJ = 1 AndAlso n.intNum = 3 AndAlso n.intJnum = 3)
 
         MainAndSub.AddJyuGyoRange({Lsn(Slot(3, 1, 1, 2), 1), Lsn(Slot(2, 1, 1, 2), 1)}, gintJyugyo + 1)
-        Assert.Equal({3, 2}, {ClassSlots(7).CRLT(0).intC, ClassSlots(8).CRLT(0).intC})
+        Assert.Equal({3, 2}, {ClassSlots(8).CRLT(0).intC, ClassSlots(9).CRLT(0).intC})
         Assert.NotNull(ClassSlots(ClassSlots.Length - 1).iOPT)
 
         Week()

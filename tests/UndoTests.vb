@@ -27,7 +27,8 @@ Public Class UndoTests
         ItteModosi.gintItteFLG = 1 : Define.BackFLG = 0 : ItteModosi.TesuCNT = 7
         MainAndSub.ReNumClass(True)
         Assert.Equal(3, Define.ClassSlots(1).CRLT(0).intC)
-        Assert.Equal(0, Define.Teach(1).intRoom)
+        ' The homeroom teacher of old class 4 follows it to 3.
+        Assert.Equal(3, Define.Teach(1).intRoom)
 
         Dim c = ItteModosi.ItteC(1)
         Assert.True(c.blnUse) : Assert.False(ItteModosi.ItteC(2).blnUse)
@@ -35,9 +36,8 @@ Public Class UndoTests
         Assert.Equal(4, c.Tbl(3).intNum)
         Assert.Equal(1, ItteModosi.ItteC1(1).Inp(3).DDHH(1, 1).IntNumZero)
         Assert.Equal(4, ItteModosi.ItteJ(1).Jyu(1).CRLT(0).intC)
-        ' The whole teacher table, then teacher 1 alone before its room was cleared.
+        ' The whole teacher table.
         Assert.Equal(0, ItteModosi.ItteT(1).intIndex) : Assert.Equal(4, ItteModosi.ItteT(1).Tbl(1).intRoom)
-        Assert.Equal(1, ItteModosi.ItteT(2).intIndex) : Assert.Equal(4, ItteModosi.ItteT(2).Tbl(0).intRoom)
         Assert.False(ItteModosi.ItteS(1).blnUse)
 
         ' Copies: changing the tables afterwards leaves the record as it was.

@@ -146,13 +146,12 @@ Partial Module MainAndSub
 
         X = 10
         y = 10
-        ' Slot 0 seeds the running count, so the first entry gets position 1.
         ClassSlots(JJ).intNKJH(0).intJnum = 0
         Dim cts2 As Integer = ClassSlots(JJ).numMAX
         For N = 1 To cts2
-            ' Positions are renumbered from 1. An entry with the same intDnum as the previous one
-            ' and an intHnum one higher joins the previous position instead of starting a new one.
-            ClassSlots(JJ).intNKJH(N).intJnum = ClassSlots(JJ).intNKJH(N - 1).intJnum + 1
+            ' A run is numbered by the position of its first entry. An entry with the same intDnum
+            ' as the previous one and an intHnum one higher joins the previous entry's run.
+            ClassSlots(JJ).intNKJH(N).intJnum = N
             ' Each code is reset to its base 10 or 20 before the runs are rebuilt. Any other value
             ' becomes 10.
             Select Case ClassSlots(JJ).intNKJH(N).intHOPT

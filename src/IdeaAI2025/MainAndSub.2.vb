@@ -68,6 +68,8 @@ Namespace IdeaAI2025
             gstrNEN(17) = "７年"
             gstrNEN(18) = "８年"
             gstrNEN(19) = "９年"
+            ' The plain grades １年 to ６年 (subMakeClassRoom labels grades above it ほか).
+            GintNEN_MAX = 6
 
 
             '学年色パレットセット

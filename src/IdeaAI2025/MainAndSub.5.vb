@@ -252,8 +252,8 @@ ByVal sOPT As String, ByVal FDflg As Integer)
         End If
         If gintTeach > 0 Then
             For i = 1 To gintTeach
-                ' A room number above gintClass is set to 0 before the lookup.
-                If Teach(i).intRoom > gintClass Then
+                ' A room number beyond TranTBL is set to 0 before the lookup.
+                If Teach(i).intRoom > UBound(TranTBL) Then
                     sItteT(i) : Teach(i).intRoom = 0
                 End If
                 Teach(i).intRoom = TranTBL(Teach(i).intRoom)
@@ -308,9 +308,9 @@ ByVal sOPT As String, ByVal FDflg As Integer)
         End If
         If gintClass > 0 Then
             For i = 1 To gintClass
-                ' Class and lesson room numbers above gintRoom become 0 instead of being looked
+                ' Class and lesson room numbers beyond TranTBL become 0 instead of being looked
                 ' up.
-                If Class_Renamed(i).intRoom > gintRoom Then
+                If Class_Renamed(i).intRoom > UBound(TranTBL) Then
                     Class_Renamed(i).intRoom = 0
                 Else
                     Class_Renamed(i).intRoom = TranTBL(Class_Renamed(i).intRoom)
@@ -319,7 +319,7 @@ ByVal sOPT As String, ByVal FDflg As Integer)
         End If
         If gintLesson > 0 Then
             For i = 1 To gintLesson
-                If Lesson(i).intRoom > gintRoom Then
+                If Lesson(i).intRoom > UBound(TranTBL) Then
                     Lesson(i).intRoom = 0
                 Else
                     Lesson(i).intRoom = TranTBL(Lesson(i).intRoom)
