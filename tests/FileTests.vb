@@ -9,7 +9,7 @@ Public Class FileTests
 
     Public Sub New()
         Directory.CreateDirectory(Dir)
-        MainAndSub.GBolTextFile = True
+        NewMainWindow()
     End Sub
 
     ''' <summary>5 days × 6 periods, 2 classes/rooms/subjects/teachers, 2 lessons and a group, placed.</summary>
@@ -72,13 +72,17 @@ Public Class FileTests
         End If
     End Sub
 
-    ''' <summary>Presses a button of the next modal dialog (Mono's file dialogs answer only through them).</summary>
-    Private Shared Sub PressOnModal(ByVal text As String)
+    ''' <summary>
+    ''' Presses a button of the next modal dialog (Mono's file dialogs answer only through them),
+    ''' after typing name into its file name box when one is given.
+    ''' </summary>
+    Private Shared Sub PressOnModal(ByVal text As String, Optional ByVal name As String = Nothing)
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                    If f.Modal Then
                                        t.Stop()
+                                       If name IsNot Nothing Then f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = name
                                        f.Controls.OfType(Of Button).First(Function(b) b.Text = text).PerformClick()
                                        Exit For
                                    End If
@@ -102,8 +106,14 @@ Public Class FileTests
         Assert.EndsWith("　t.idex", MainForm.Instance.Text)
         Assert.Equal(Dir & "t.idex", GetSetting("ideaAI2025T", "Recent", "1", ""))
 
+        ' 開く from the start dialog, cancelled: nothing is read. Then a file picked in the dialog.
         subInitTBL() : gintDay = 0 : GintFileState = 0
-        Assert.Equal(0, funGetIdeFile(Dir & "t.idex"))
+        frmKidou.Instance.Show(MainForm.Instance)
+        PressOnModal("Cancel")
+        frmKidou.Instance.Controls.OfType(Of Button).First(Function(b) b.Text = "開く").PerformClick()
+        Assert.Equal({0, 0}, {gintDay, gintClass})
+        PressOnModal("Open", Dir & "t.idex")
+        MainForm.Instance.menuOpen.PerformClick()
         AssertSame(before, Tables(), "tables")
         ' Grids: lesson 1 at (2,3) for class 1, the group at (4,4) for class 2 and teacher 1.
         Assert.Equal(1, InClass2020(1).DDHH(2, 3).IntNumZero)
@@ -152,10 +162,16 @@ Public Class FileTests
         Assert.Equal({5, 1, 30, 2}, {Sentaku(1).intDnum(1), Sentaku(1).intHnum(1), Sentaku(1).intNKJH(1).intHOPT, Sentaku(1).intCRLTMAX})
         Assert.Equal("○", New String(Sentaku(1).CRLT(2).jFlg))
         Assert.Equal(1, InClass2020(1).DDHH(1, 2).IntNumZero)
-        ' A lesson naming a teacher that does not exist: refused, nothing read.
+        ' A lesson naming a teacher that does not exist, or no line of the parts asked for: refused, nothing read.
         File.WriteAllLines(Dir & "bad.idd", {"C,X,X,X,,0", "J,1,1,1,9,1,0"})
         Assert.Equal(1, subGetiddFILE(Dir & "bad.idd", "CJ"))
-        Assert.Equal("1A", Class_Renamed(1).strName)
+        Assert.Equal(1, subGetiddFILE(Dir & "bad.idd", "HLT"))
+        Assert.Equal({"1A", "5"}, {Class_Renamed(1).strName, CStr(gintDay)})
+        ' 20 days: the grids are sized by the file's days, and the check runs over them.
+        File.WriteAllLines(Dir & "long.idd", {"H,20,6,,," & opt, "C,1A,1A,1-A,１年," & opt})
+        Assert.Equal(0, subGetiddFILE(Dir & "long.idd", "HC"))
+        Assert.Equal({20, 20}, {gintKihon.iNM.GetUpperBound(0), Class_Renamed(1).iOPT.iNM.GetUpperBound(0)})
+        Assert.Equal(0, fiLCCheck())
     End Sub
 
     <Fact>
@@ -198,6 +214,8 @@ Public Class FileTests
             Assert.Equal("サンプルのＡＩ時間割 2025 Pro 体験版　" & name, MainForm.Instance.Text)
         Next
         Assert.True(frmAutoReport.Instance.Visible And frmTenall2.Instance.Visible And frmTestV.Instance.Visible)
+        Application.DoEvents()
+        Assert.Equal({"１年", "1A、1B"}, {frmTestV.Instance.grd.Rows(0).Cells(0).Value, frmTestV.Instance.grd.Rows(0).Cells(2).Value})
         Assert.Equal(2, gintModeFLG)
         ' Without lessons the simple set-up opens on the grades: １年 with classes 1 and 2.
         Assert.Equal({1, 1, 1, 2}, {JKantan.tNenMAX, JKantan.tNen(1).intNen, JKantan.tNen(1).intCls(1), JKantan.tNen(1).intCls(2)})

@@ -141,7 +141,7 @@ Public Class FormTests
         Assert.Equal(FormWindowState.Normal, frmTenall2.Instance.WindowState)
         ' The caller's own window stays.
         Open(frmAutoReport.Instance)
-        MainAndSub.subUNLoadWithoutME(frmAutoReport.Instance.Name)
+        MainAndSub.subUNLoadWithoutME("frmAutoReport")
         Pump()
         Assert.Equal({"frmAutoReport"}, Showing())
         Open(frmTenall2.Instance)

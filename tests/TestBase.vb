@@ -15,8 +15,14 @@ Public MustInherit Class TestBase
             Catch ex As Exception
             End Try
         Next
-        Define.gintDay = 0 : Define.gintHour = 0
+        Define.gintDay = 0 : Define.gintHour = 0 : MainAndSub.GBolTextFile = False : TENAOSI.TenaTBLs = New TENAOSI.TenaTBL() {}
         MainAndSub.subInitTBL()
+    End Sub
+
+    ''' <summary>A new main window, loaded as the program loads it (Main's handler is not attached).</summary>
+    Protected Shared Sub NewMainWindow()
+        MainForm.Instance.Dispose()
+        MainForm.Instance.Show()
     End Sub
 
     ''' <summary>

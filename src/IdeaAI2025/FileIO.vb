@@ -175,8 +175,12 @@ Partial Module MainAndSub
         Return a IsNot Nothing AndAlso count >= 0 AndAlso a.GetLength(0) > count
     End Function
 
-    ''' <summary>Sizes the day/hour tables to the tables just read, and rebuilds the grids.</summary>
+    ''' <summary>
+    ''' Sizes the day/hour tables to the tables just read, and rebuilds the grids. The runs of the
+    ''' last learning pass (frmTenall2's list) belonged to the old timetable and are dropped.
+    ''' </summary>
     Private Sub subAfterFileRead()
+        TENAOSI.TenaTBLs = New TENAOSI.TenaTBL() {}
         InitDayAndHour()
         sJSSETALL(True)
         RefreshTenatblV_Shitei()
@@ -190,22 +194,25 @@ Partial Module MainAndSub
     ''' the file cannot be read (then nothing changes).
     ''' </summary>
     Public Function subGetiddFILE(ByVal path As String, ByVal parts As String) As Integer
-        Dim nDay As Integer = gintDay, nHour As Integer = gintHour
+        Dim nDay As Integer = gintDay, nHour As Integer = gintHour, oldDay As Integer = gintDay, oldHour As Integer = gintHour
         Dim sDay() As String = gstrDay, sHour() As String = gstrHour
         Dim kihon As AssignmentGrid = gintKihon
         Dim cls As New List(Of tblClass), les As New List(Of tblClass), tea As New List(Of tblClass)
         Dim jyu As New List(Of TblAllJYUGYO), sen As New List(Of TblAllJYUGYO)
-        Dim f() As String
+        Dim f() As String, nRead As Integer = 0
         Try
             For Each ln As String In File.ReadAllLines(path, System.Text.Encoding.UTF8)
                 If Trim(ln) = "" Then Continue For
                 f = ln.Split(","c)
                 ' E lines are the entries of the group above them, and are read with part S.
                 If InStr(parts, If(f(0) = "E", "S", f(0))) = 0 Then Continue For
+                nRead += 1
                 Select Case f(0)
                     Case "H"
                         nDay = CInt(f(1)) : nHour = CInt(f(2))
                         If nDay < 1 OrElse nHour < 1 Then Return 1
+                        ' The grids made from here on are sized by the file's days and hours.
+                        gintDay = nDay : gintHour = nHour
                         ReDim sDay(Math.Max(14, nDay)) : ReDim sHour(Math.Max(16, nHour))
                         Dim dn() As String = Split(f(3), " "), hn() As String = Split(f(4), " ")
                         For i As Integer = 1 To Math.Min(nDay, dn.Length) : sDay(i) = dn(i - 1) : Next
@@ -241,6 +248,8 @@ Partial Module MainAndSub
                         Return 1
                 End Select
             Next
+            ' A file with no line of the parts asked for is not read.
+            If nRead = 0 Then Return 1
             ' Every lesson and group entry must name a class, subject and teacher that exist.
             Dim nC As Integer = If(InStr(parts, "C") > 0, cls.Count, gintClass)
             Dim nL As Integer = If(InStr(parts, "L") > 0, les.Count, gintLesson)
@@ -258,6 +267,9 @@ Partial Module MainAndSub
         Catch ex As Exception
             Debug.Print(ex.ToString)
             Return 1
+        Finally
+            ' Set again below once the whole file is read.
+            gintDay = oldDay : gintHour = oldHour
         End Try
         If InStr(parts, "H") > 0 Then
             gintDay = nDay : gintHour = nHour : gstrDay = sDay : gstrHour = sHour : gintKihon = kihon

@@ -25,9 +25,19 @@ Partial Public Class MainForm
         RegSort(0)
     End Sub
 
-    ''' <summary>Opens the recent file that was clicked, the way Main opens a file argument.</summary>
+    ''' <summary>開く: asks for a timetable file (.idex, .ide or .idd) and opens it. Cancel does nothing.</summary>
+    Public Sub menuOpen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menuOpen.Click
+        Dim strPath As String = fstrGetPathName(3, "")
+        If strPath <> "" Then OpenTimetable(strPath)
+    End Sub
+
+    ''' <summary>Opens the recent file that was clicked.</summary>
     Public Sub MRecent_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim filePath1 As String = VB.Trim(CType(sender, ToolStripItem).Text)
+        OpenTimetable(VB.Trim(CType(sender, ToolStripItem).Text))
+    End Sub
+
+    ''' <summary>Opens a timetable file the way Main opens a file argument.</summary>
+    Public Sub OpenTimetable(ByVal filePath1 As String)
         If Not FileExists(filePath1) Then
             MessageBox.Show(Me, filePath1 & " が見つかりません。", "エラーメッセージ", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub

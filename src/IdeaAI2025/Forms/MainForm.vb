@@ -87,6 +87,18 @@ Partial Public Class MainForm
         popC = New ContextMenuStrip : popC.Items.AddRange(New ToolStripItem() {popCPASTE, popCCUT, popCINS})
     End Sub
 
+    ''' <summary>
+    ''' The start: only File, New, Open and Exit are enabled until a timetable is open; files are
+    ''' picked in the dialogs (GBolTextFile); after Main (the Load handler) the File menu lists the
+    ''' recent files.
+    ''' </summary>
+    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        GBolTextFile = True
+        gintModeFLG = 0 : subMenuSET()
+        MyBase.OnLoad(e)
+        RegSort(0)
+    End Sub
+
     Private Shared Sub MainForm_Load(sender As Object, e As EventArgs)
         MainAndSub.Main()
     End Sub

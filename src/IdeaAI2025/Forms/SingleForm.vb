@@ -17,9 +17,16 @@ Public Class SingleForm(Of T As {Form, New})
 
     ''' <summary>Names the window after its class (FrmTHREAD matches windows by Name).</summary>
     Protected Sub SetUp(ByVal title As String, ByVal mdiChild As Boolean)
-        Name = GetType(T).Name
+        ' Interned: subUNLoadWithoutME compares names with Is.
+        Name = String.Intern(GetType(T).Name)
         Text = title
         If mdiChild Then MdiParent = MainForm.Instance
+    End Sub
+
+    ''' <summary>A view paints its data when it is shown (FrmTHREAD dispatches by Name).</summary>
+    Protected Overrides Sub OnShown(ByVal e As EventArgs)
+        MyBase.OnShown(e)
+        FrmTHREAD(Me)
     End Sub
 
     ''' <summary>

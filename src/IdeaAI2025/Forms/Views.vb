@@ -37,6 +37,22 @@ Friend Module ViewText
         Return Trim(Class_Renamed(x.intC).strName) & " " & Trim(Lesson(x.intL).strName) & " " & Trim(Teach(x.intT).strName)
     End Function
 
+    ''' <summary>The start dialog's buttons: 開く (the File menu's open) and 閉じる.</summary>
+    Friend Sub StartButtons(ByVal f As Form)
+        Dim cmdOpen As New Button With {.Text = "開く", .Location = New Point(30, 20)}
+        Dim cmdClose As New Button With {.Text = "閉じる", .Location = New Point(130, 20)}
+        AddHandler cmdOpen.Click, Sub()
+                                      f.Close()
+                                      MainForm.Instance.menuOpen_Click(f, EventArgs.Empty)
+                                  End Sub
+        AddHandler cmdClose.Click, Sub() f.Close()
+        f.ClientSize = New Size(240, 70)
+        f.FormBorderStyle = FormBorderStyle.FixedDialog : f.MaximizeBox = False : f.MinimizeBox = False
+        f.StartPosition = FormStartPosition.CenterParent
+        f.CancelButton = cmdClose
+        f.Controls.AddRange({cmdOpen, cmdClose})
+    End Sub
+
     ''' <summary>A read-only grid that fills its window.</summary>
     Friend Function NewGrid() As DataGridView
         Dim g As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False,
@@ -460,6 +476,7 @@ Public Class frmKidou
 
     Public Sub New()
         SetUp("はじめに", False)
+        StartButtons(Me)
     End Sub
 End Class
 
@@ -468,6 +485,7 @@ Public Class frmKidouSP
 
     Public Sub New()
         SetUp("はじめに", False)
+        StartButtons(Me)
     End Sub
 End Class
 
