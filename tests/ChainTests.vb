@@ -15,14 +15,14 @@ Friend Module TT
         For Each a In {Define.Class_Renamed, Define.Room, Define.Lesson, Define.Teach}
             Define.InitTbClass(a)
             For i As Integer = 1 To n
-                a(i).intNum = i : a(i).strName = "N" & i
+                a(i).intNum = i : a(i).strName = "N" & i : a(i).iOPT.iNM = CType(gintKihon.iNM.Clone, Integer(,))
             Next
         Next
         ReDim InClass2020(n), InRoom2020(n), InLesson2020(n), InTeach2020(n)
         Define.gintJyugyo = 0 : ReDim Define.ClassSlots(0) : Define.ClassSlots(0).Initialize()
         Define.gintSJyugyo = 0 : ReDim Define.Sentaku(0) : Define.Sentaku(0).Initialize()
         Define.gintCHUDAN = 0 : Define.gintSIKO = 4 : TENAOSI.TeachTeNaMode = 0 : TENAOSINEXT.PhaseOfTeian = 0
-        Define.gintTeachMASK = 0 : Define.gintClassMASK = 0 : Define.gintLessonMASK = 0
+        Define.gintTeachMASK = 0 : Define.gintClassMASK = 0 : Define.gintLessonMASK = 0 : gintONAJI = 1
     End Sub
 
     ''' <summary>Lesson with class/room/subject/teacher and runs of the given lengths (unplaced); returns its number.</summary>

@@ -161,7 +161,7 @@ Public Class FormTests
         For Each dic In {LimitSettings.AnCountOfClass, LimitSettings.AnCountOfCRLT, LimitSettings.AnCountOfGakunen, LimitSettings.AnCountOfJUGYO, LimitSettings.AnCountOfSentaku, LimitSettings.AnCountOfTeach, LimitSettings.AnCountOfYohbi}
             dic.Clear()
         Next
-        LimitSettings.AnCountOfTeach(2) = 5
+        LimitSettings.AnCountOfTeach(2) = 5 : LimitSettings.AnIntOptLearns = 1
         TENAOSI.TenaTBLs = {}
         MainAndSub.sfrmPaintALL()
         Assert.Equal({"１年", "2", "1A、1B"}, frmTestV.Instance.grd.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)).ToArray())

@@ -268,6 +268,7 @@ Public Class GridTests
         Next
         MainAndSub.sJSSETALL(False)
         fmLOG.Instance.Text1.Text = ""
+        AnswerModal(DialogResult.OK, 2)                          ' the message of each check that finds one
         ' 1-1: 29 to place (28 + the group's second period), 30 - 3 cells free
         Assert.Equal(1, komaCHK.fiLCCheck())
         Assert.Contains("クラス「1-1」は、残り駒(29)が空き時間(27)より多いため", fmLOG.Instance.Text1.Text)

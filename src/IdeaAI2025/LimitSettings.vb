@@ -29,10 +29,11 @@ Public Module LimitSettings
 
     ' 不可の理由（INMSet.BolAR の添字）。51 制限曜日時限、62 元の位置は呼出し側が立てる
     Public Const NG_KIHON As Integer = 1   ' 基本時間外、または連続が日の終わりを越える
-    Public Const NG_OPT As Integer = 2     ' 授業自身のオプション(iOPT)
+    Public Const NG_OPT As Integer = 2     ' 授業自身、またはそのクラス・教室・科目・先生のオプション(iOPT)
     Public Const NG_MASK As Integer = 3    ' マスクで固定された駒
     Public Const NG_KOTEI As Integer = 4   ' 確定（固定）駒
     Public Const NG_CHAIN As Integer = 5   ' 連鎖中・スタック上の駒を動かすことになる
+    Public Const NG_ONAJI As Integer = 6   ' 同TCL禁止：同じ日に同じクラス・科目・先生の別の駒がある
 
     ' 学習中の最良の配置（AlwaysThis）
     Private BestNOKORI As Integer = -1
@@ -104,7 +105,8 @@ Public Module LimitSettings
 
     ''' <summary>
     ''' Every day/hour where the whole run (intLEN periods from that hour) fits: -1 where the base
-    ''' grid, the lesson's own iOPT, the mask or a fixed lesson forbids it (or, in the chain, it
+    ''' grid, the options of the lesson and of its classes/rooms/subjects/teachers, 同TCL禁止, the
+    ''' mask or a fixed lesson forbids it (or, in the chain, it
     ''' would lift a run of the chain or the stack); 0 where class, room and teacher are free; 1
     ''' with the blocking runs in Goteians otherwise. A cell already -1 stays -1.
     ''' </summary>
@@ -154,12 +156,38 @@ Public Module LimitSettings
         End If
         Dim intNG As Integer
         For Each c As Define2.ClassRoomSlot In fCRLTsOf(wkTJ.intSJ, wkTJ.intNum, e)
+            If fOptNG(Define.Class_Renamed, c.intC, d, hh) OrElse fOptNG(Define.Room, c.intR, d, hh) OrElse
+                fOptNG(Define.Lesson, c.intL, d, hh) OrElse fOptNG(Define.Teach, c.intT, d, hh) Then Return NG_OPT
+            If wkTJ.intSJ = 1 AndAlso gintONAJI > 0 AndAlso wkJ.intSpecialP <> 1 AndAlso fBolOnajiDay(wkTJ, c, d) Then Return NG_ONAJI
             intNG = fGridNG(wkTJ, InClass2020, c.intC, d, hh, lst, bolAuto)
             If intNG = 0 Then intNG = fGridNG(wkTJ, InRoom2020, c.intR, d, hh, lst, bolAuto)
             If intNG = 0 Then intNG = fGridNG(wkTJ, InTeach2020, c.intT, d, hh, lst, bolAuto)
             If intNG <> 0 Then Return intNG
         Next
         Return 0
+    End Function
+
+    ''' <summary>The cell is closed (0 or less) in the option grid of row idx (0 = none) of a class/room/subject/teacher table.</summary>
+    Private Function fOptNG(ByVal tbl() As tblClass, ByVal idx As Integer, ByVal d As Integer, ByVal hh As Integer) As Boolean
+        If idx <= 0 OrElse idx > UBound(tbl) OrElse tbl(idx).iOPT.iNM Is Nothing Then Return False
+        Return tbl(idx).iOPT.iNM(d, hh) <= 0
+    End Function
+
+    ''' <summary>
+    ''' 同TCL禁止: day d of the class already holds another run of a lesson with the same class,
+    ''' subject and teacher (the lesson itself, or a row split off it by fJSplit).
+    ''' </summary>
+    Private Function fBolOnajiDay(ByRef wkTJ As TENAOSI.tblTEIAN, ByVal c As Define2.ClassRoomSlot, ByVal d As Integer) As Boolean
+        If c.intC <= 0 OrElse c.intC > UBound(InClass2020) OrElse InClass2020(c.intC).DDHH Is Nothing Then Return False
+        For h As Integer = 1 To Define.gintHour
+            Dim cell As Define2.tblINDH2020 = InClass2020(c.intC).DDHH(d, h)
+            For w As Integer = 1 To cell.IntNumZero
+                Dim x As Define2.tblNKJH = cell.IntNKJH_AR(w)
+                If x.intNum <= 0 OrElse x.intHOPT > 29 OrElse (x.intNum = wkTJ.intNum AndAlso x.intJnum = wkTJ.intJnum) Then Continue For
+                If Define.ClassSlots(x.intNum).CRLT(0).intL = c.intL AndAlso Define.ClassSlots(x.intNum).CRLT(0).intT = c.intT Then Return True
+            Next
+        Next
+        Return False
     End Function
 
     ''' <summary>The class/room/subject/teacher rows taking part in entry e of a lesson or group.</summary>

@@ -3,7 +3,7 @@ Option Explicit On
 Namespace IdeaAI2025
 ''' <summary>Checks made before the learning run: who holds more periods than free cells.</summary>
 Public Module komaCHK
-    ''' <summary>Logs each class with more periods to place than free cells; returns how many.</summary>
+    ''' <summary>Logs and shows each class with more periods to place than free cells; returns how many.</summary>
     Public Function fiLCCheck() As Integer
         Return fiKomaCheck(1)
     End Function
@@ -16,12 +16,13 @@ Public Module komaCHK
     ''' <summary>
     ''' kind 1 = class, 4 = teacher. For each one: the unplaced periods of its lessons and of the
     ''' group periods it takes part in (○), against the cells of the week (gintKihon) that none of
-    ''' its placed periods holds.
+    ''' its placed periods holds. What it finds goes to fmLOG and, before the run goes on, to a
+    ''' message.
     ''' </summary>
     Private Function fiKomaCheck(ByVal kind As Integer) As Integer
         Dim X, I, E, M, D, H, N, F, cnt As Integer
         Dim bolIn As Boolean
-        Dim strName As String
+        Dim strName As String, strMES As String = ""
         fiKomaCheck = 0
         cnt = If(kind = 1, gintClass, gintTeach)
         For X = 1 To cnt
@@ -52,9 +53,13 @@ Public Module komaCHK
             If N > F Then
                 fiKomaCheck += 1
                 If kind = 1 Then strName = "クラス「" & Trim(Class_Renamed(X).strName) Else strName = "先生「" & Trim(Teach(X).strName)
-                fmLOG.Instance.Text1.Text = fmLOG.Instance.Text1.Text & strName & "」は、残り駒(" & N & ")が空き時間(" & F & ")より多いため、全部は配置できません" & vbCrLf
+                strMES = strMES & strName & "」は、残り駒(" & N & ")が空き時間(" & F & ")より多いため、全部は配置できません" & vbCrLf
             End If
         Next
+        If strMES <> "" Then
+            fmLOG.Instance.Text1.Text = fmLOG.Instance.Text1.Text & strMES
+            MessageBox.Show(MainForm.Instance, strMES, "残り駒のチェック")
+        End If
     End Function
 
     Private Function fiCRLTNo(ByRef crlt As Define2.ClassRoomSlot, ByVal kind As Integer) As Integer

@@ -185,7 +185,7 @@ Public Class frmMsg
     End Sub
 End Class
 
-''' <summary>The learning run's choices: passes, kind and time limit.</summary>
+''' <summary>The learning run's choices: passes, kind, time limit, the analysis of what is left and saving the best result.</summary>
 Public Class frmLearnGo
     Inherits SingleForm(Of frmLearnGo)
     Public numLearns As New NumericUpDown With {.Minimum = 0, .Maximum = 9999, .Location = New Point(150, 10)}
@@ -194,19 +194,21 @@ Public Class frmLearnGo
         New RadioButton With {.Text = "選択・合同の授業", .AutoSize = True, .Location = New Point(16, 68)},
         New RadioButton With {.Text = "クラスの授業", .AutoSize = True, .Location = New Point(16, 92)}}
     Public numSeigen As New NumericUpDown With {.Minimum = 0, .Maximum = 999999, .Location = New Point(150, 124)}
-    Public cmdOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Location = New Point(60, 164)}
-    Public cmdCancel As New Button With {.Text = "キャンセル", .DialogResult = DialogResult.Cancel, .Location = New Point(150, 164)}
+    Public chkAnNOKORI As New CheckBox With {.Text = "残り駒を解析する", .AutoSize = True, .Location = New Point(16, 156)}
+    Public chkSave As New CheckBox With {.Text = "最良の結果を保存する", .AutoSize = True, .Location = New Point(16, 180)}
+    Public cmdOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Location = New Point(60, 214)}
+    Public cmdCancel As New Button With {.Text = "キャンセル", .DialogResult = DialogResult.Cancel, .Location = New Point(150, 214)}
 
     Public Sub New()
         SetUp("時間割作成（学習）", False)
         FormBorderStyle = FormBorderStyle.FixedDialog
         MaximizeBox = False : MinimizeBox = False
         StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(300, 200)
+        ClientSize = New Size(300, 250)
         AcceptButton = cmdOK : CancelButton = cmdCancel
         Controls.AddRange(New Control() {New Label With {.Text = "学習の回数", .AutoSize = True, .Location = New Point(16, 12)}, numLearns,
             optType(1), optType(2), optType(3),
-            New Label With {.Text = "制限時間（秒）", .AutoSize = True, .Location = New Point(16, 126)}, numSeigen, cmdOK, cmdCancel})
+            New Label With {.Text = "制限時間（秒）", .AutoSize = True, .Location = New Point(16, 126)}, numSeigen, chkAnNOKORI, chkSave, cmdOK, cmdCancel})
     End Sub
 
     '表示のたびに今の設定を読む
@@ -215,16 +217,29 @@ Public Class frmLearnGo
         numLearns.Value = Math.Max(numLearns.Minimum, Math.Min(numLearns.Maximum, GintOptLearns))
         optType(If(GintOptLearnType >= 1 And GintOptLearnType <= 3, GintOptLearnType, 1)).Checked = True
         numSeigen.Value = Math.Max(numSeigen.Minimum, Math.Min(numSeigen.Maximum, AIgogo.gintSEIGEN))
+        chkAnNOKORI.Checked = Define2.GintLearnAnNOKORI = 1
+        chkSave.Checked = LimitSettings.GintLearnedSave > 0
     End Sub
 
-    'OKのときだけ設定を書く
+    'OKのときだけ設定を書く。キャンセルは残り時間を0にして、学習を始めない
     Private Sub frmLearnGo_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
-        If DialogResult <> DialogResult.OK Then Exit Sub
+        If DialogResult <> DialogResult.OK Then
+            AIgogo.gintLIMIT = 0
+            Exit Sub
+        End If
         GintOptLearns = CInt(numLearns.Value)
         For i As Integer = 1 To 3
             If optType(i).Checked Then GintOptLearnType = i
         Next
         AIgogo.gintSEIGEN = CInt(numSeigen.Value)
+        Define2.GintLearnAnNOKORI = If(chkAnNOKORI.Checked, 1, 0)
+        LimitSettings.GintLearnedSave = If(chkSave.Checked, 1, 0)
+        '保存先：開いている時間割の横に「名前＋学習結果.idex」（開いていなければ自動バックアップのフォルダ）
+        If chkSave.Checked AndAlso Trim(gstrDataFileName) <> "" Then
+            LimitSettings.LearnedSavePath = gstrDataPathName & IO.Path.GetFileNameWithoutExtension(Trim(gstrDataFileName)) & "学習結果.idex"
+        ElseIf chkSave.Checked Then
+            LimitSettings.LearnedSavePath = IO.Path.Combine(IO.Path.GetDirectoryName(gstrSavePath), "学習結果.idex")
+        End If
     End Sub
 End Class
 
@@ -232,7 +247,7 @@ End Class
 Public Class frmTenall2
     Inherits SingleForm(Of frmTenall2)
     Public Option1() As RadioButton = {New RadioButton With {.Text = "全体", .Location = New Point(8, 4)}, New RadioButton With {.Text = "進捗", .Location = New Point(120, 4)}}
-    Public WithEvents Timer1 As New Timer
+    Public WithEvents Timer1 As New Timer With {.Interval = 1000}
     Public TimerP As Boolean
     Public grd As DataGridView = NewGrid()
     Private _narabi() As TENAOSI.TenaTBL = {}
@@ -246,8 +261,15 @@ Public Class frmTenall2
         Controls.Add(top)
     End Sub
 
+    '並べ替えて、各駒の今の位置（日時）を入れる。未配置は空欄
     Public Sub sNarabiSET()
         _narabi = NarabiTeian(TENAOSI.TenaTBLs)
+        For i As Integer = 0 To _narabi.Length - 1
+            With _narabi(i).Teian
+                Dim j As Define2.TblAllJYUGYO = If(.intSJ = 2, Sentaku(.intNum), ClassSlots(.intNum))
+                .intSDD = j.intDnum(.intJnum) : .intSHH = j.intHnum(.intJnum)
+            End With
+        Next
     End Sub
 
     Public Sub ReDesigner()
@@ -256,6 +278,11 @@ Public Class frmTenall2
 
     Public Sub frmTenall2_Paint(ByVal f As Object)
         FillTeian(grd, _narabi)
+    End Sub
+
+    '学習中、配置の進み具合を描き直す
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
+        FrmTHREAD(Me)
     End Sub
 End Class
 
@@ -444,12 +471,12 @@ Public Class FrmAssistAI
         Text1.Text = s
     End Sub
 
-    '見出しと、多い順の「名前：回数」
+    '見出しと、多い順の「名前：回数」（回数は学習1回あたり）
     Private Shared Function Counts(ByVal title As String, ByVal dic As Dictionary(Of Integer, Integer), ByVal name As Func(Of Integer, String)) As String
         If dic.Count = 0 Then Return ""
         Dim s As String = "【" & title & "】" & vbCrLf
         For Each kv In dic.OrderByDescending(Function(x) x.Value)
-            s &= "  " & name(kv.Key) & "：" & kv.Value & vbCrLf
+            s &= "  " & name(kv.Key) & "：" & kv.Value / LimitSettings.AnIntOptLearns & vbCrLf
         Next
         Return s & vbCrLf
     End Function
