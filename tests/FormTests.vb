@@ -155,7 +155,7 @@ Public Class FormTests
     Public Sub RepaintingTheViews()
         MakeTimetable()
         MainAndSub.gintSSName = 1
-        Open(frmClassJA.Instance, frmTeachJA.Instance, frmClassA.Instance, frmTenall2.Instance, FrmAssistAI.Instance, frmTestV.Instance)
+        Open(frmClassJA.Instance, frmTeachJA.Instance, frmClassA.Instance, frmTenall2.Instance, FrmAssistAI.Instance, frmTestV.Instance, frmAutoReport.Instance)
         Define.Class_Renamed(1).strZoku1 = "１年" : Define.Class_Renamed(2).strZoku1 = "１年"
         JKantan.Set_tNen()
         For Each dic In {LimitSettings.AnCountOfClass, LimitSettings.AnCountOfCRLT, LimitSettings.AnCountOfGakunen, LimitSettings.AnCountOfJUGYO, LimitSettings.AnCountOfSentaku, LimitSettings.AnCountOfTeach, LimitSettings.AnCountOfYohbi}
@@ -207,6 +207,12 @@ Public Class FormTests
         Assert.False(frmTeachJA.Instance.Enabled)
         MainAndSub.sfrmEnableALLnMe(frmClassJA.Instance, True)
         Assert.True(frmTeachJA.Instance.Enabled)
+        ' 時間割の状況 shows the counts of now: lesson 2 lifted and counted again
+        Define.ClassSlots(2).intDnum(1) = 0 : Define.ClassSlots(2).intHnum(1) = 0
+        MainAndSub.sJSSETALL(False)
+        MainAndSub.sfrmPaintALL()
+        Assert.Equal("全 3 駒：配置済み 2 駒、残り 1 駒", frmAutoReport.Instance.lblKoma.Text)
+        Assert.Single(frmAutoReport.Instance.lstNokori.Items)
     End Sub
 
     <Fact>

@@ -84,15 +84,17 @@ Public Class LearnTests
         Assert.Equal(dir & "school学習結果.idex", LimitSettings.LearnedSavePath)   ' the best result, beside the timetable
         Assert.True(IO.File.Exists(LimitSettings.LearnedSavePath))
         IO.File.Delete(LimitSettings.LearnedSavePath)
-        ' frmTenall2's timer shows where each run of the pass now stands
+        ' frmTenall2 shows where each run of the pass now stands; after the run its timer leaves the rows as they are
         Dim g As DataGridView = frmTenall2.Instance.grd
-        g.Rows.Clear()
-        Dim sw = Diagnostics.Stopwatch.StartNew()
-        Do While g.Rows.Count = 0 AndAlso sw.ElapsedMilliseconds < 5000
-            Application.DoEvents()
-        Loop
         Assert.Equal(TENAOSI.TenaTBLs.Length, g.Rows.Count)
         Assert.All(g.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.NotEqual("", CStr(r.Cells(4).Value)))
+        Assert.True(frmTenall2.Instance.Timer1.Enabled)
+        g.Rows(0).Cells(4).Value = "選んだ行"
+        Dim sw = Diagnostics.Stopwatch.StartNew()
+        Do While sw.ElapsedMilliseconds < 1500
+            Application.DoEvents()
+        Loop
+        Assert.Equal("選んだ行", g.Rows(0).Cells(4).Value)
 
         ' Cancel after a run: the timetable stays as it is (one run lifted by hand)
         AIgogo.sJOutTujyo(1, 1, 1, Define.ClassSlots(1).intDnum(1), Define.ClassSlots(1).intHnum(1))

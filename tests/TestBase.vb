@@ -16,6 +16,7 @@ Public MustInherit Class TestBase
             End Try
         Next
         Define.gintDay = 0 : Define.gintHour = 0 : MainAndSub.GBolTextFile = False : TENAOSI.TenaTBLs = New TENAOSI.TenaTBL() {}
+        Define2.GintLearnAnNOKORI = 0 : LimitSettings.GintLearnedSave = 0 : LimitSettings.LearnedSavePath = ""
         MainAndSub.subInitTBL()
     End Sub
 

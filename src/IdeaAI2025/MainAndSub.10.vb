@@ -100,6 +100,8 @@ Partial Module MainAndSub
 
             ElseIf aobj.Name = "FrmAssistAI" Then
                 aobj.FrmAssistAI_Paint(aobj)
+            ElseIf aobj.Name = "frmAutoReport" Then
+                aobj.frmAutoReport_Paint(aobj)
 
             ElseIf aobj.Name = "frmJyuSpecial" Then
                 aobj.DGVLoad()

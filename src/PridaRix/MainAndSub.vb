@@ -156,8 +156,8 @@ Partial Module MainAndSub
         End If
         Dim thd As Threading.Thread
         Dim wintCnt As Integer
-        ' subInitTBL runs in parallel with the resource loading below. Main never joins this
-        ' thread, so later code must not assume the tables are finished.
+        ' subInitTBL runs in parallel with the resource loading below. Main joins this thread
+        ' before the tables are read and the file argument is opened.
         thd = New Threading.Thread(AddressOf subInitTBL)
         thd.Start()
         ' Loads New_Mark_0 to New_Mark_63, so ClsO needs at least 64 slots.
@@ -171,6 +171,7 @@ Partial Module MainAndSub
         Next
         PictIcnDrg = New Cursor(My.Resources._2003point2.Handle)
         PictIcnMou = Cursors.Default
+        thd.Join()
         'Initialize
         Try
             'ファイルを開く

@@ -296,9 +296,9 @@ Public Class frmTenall2
         FillTeian(grd, _narabi)
     End Sub
 
-    '学習中、配置の進み具合を描き直す
+    '学習中だけ、配置の進み具合を描き直す（学習の後は選んだ行をそのままにする）
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
-        FrmTHREAD(Me)
+        If GBolLearning Then FrmTHREAD(Me)
     End Sub
 End Class
 
