@@ -2,14 +2,19 @@ Option Strict Off
 
 ''' <summary>A small timetable of our own: days × hours, numbered classes/rooms/subjects/teachers and lessons.</summary>
 Friend Module TT
-    Sub Week(ByVal days As Integer, ByVal hours As Integer, ByVal n As Integer)
+    ''' <summary>days × hours, every cell of the base grid open.</summary>
+    Sub OpenWeek(ByVal days As Integer, ByVal hours As Integer)
         Define.gintDay = days : Define.gintHour = hours
-        gintKihon.Initialize() : Define.gintMASK.Initialize()
+        gintKihon.Initialize()
         For d As Integer = 1 To days
             For h As Integer = 1 To hours
                 gintKihon.iNM(d, h) = 1
             Next
         Next
+    End Sub
+
+    Sub Week(ByVal days As Integer, ByVal hours As Integer, ByVal n As Integer)
+        OpenWeek(days, hours) : Define.gintMASK.Initialize()
         Define.gintClass = n : Define.gintRoom = n : Define.gintLesson = n : Define.gintTeach = n
         ReDim Define.Class_Renamed(n), Define.Room(n), Define.Lesson(n), Define.Teach(n)
         For Each a In {Define.Class_Renamed, Define.Room, Define.Lesson, Define.Teach}

@@ -77,18 +77,10 @@ Public Class FileTests
     ''' after typing name into its file name box when one is given.
     ''' </summary>
     Private Shared Sub PressOnModal(ByVal text As String, Optional ByVal name As String = Nothing)
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                   If f.Modal Then
-                                       t.Stop()
-                                       If name IsNot Nothing Then f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = name
-                                       f.Controls.OfType(Of Button).First(Function(b) b.Text = text).PerformClick()
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
+        OnModal(1, Sub(f)
+                       If name IsNot Nothing Then f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = name
+                       f.Controls.OfType(Of Button).First(Function(b) b.Text = text).PerformClick()
+                   End Sub)
     End Sub
 
     <Fact>

@@ -9,13 +9,7 @@ Public Class FormTests
     ' 5 days × 6 periods. Classes 1A, 1B; one room; teachers 佐藤, 鈴木; subjects 国語, 数学, 英語.
     ' Lesson 1: 1A 国語 佐藤 on (1,1); lesson 2: 1B 数学 鈴木 on (2,3); group 1 選択A: 1A 英語 鈴木 on (3,2).
     Private Shared Sub MakeTimetable()
-        Define.gintDay = 5 : Define.gintHour = 6
-        MainAndSub.gintKihon.Initialize()
-        For d As Integer = 1 To 5
-            For h As Integer = 1 To 6
-                MainAndSub.gintKihon.iNM(d, h) = 1
-            Next
-        Next
+        TT.OpenWeek(5, 6)
         Define.gintClass = 2 : Define.gintTeach = 2 : Define.gintLesson = 3 : Define.gintRoom = 1
         ReDim Define.Class_Renamed(2), Define.Teach(2), Define.Lesson(3), Define.Room(1)
         Define.InitTbClass(Define.Class_Renamed) : Define.InitTbClass(Define.Teach) : Define.InitTbClass(Define.Lesson) : Define.InitTbClass(Define.Room)
@@ -71,37 +65,6 @@ Public Class FormTests
     Private Shared Function Shown(ByVal ofTeach As Boolean, ByVal r As Integer, ByVal d As Integer, ByVal h As Integer) As String
         Dim g As DataGridView = If(ofTeach, frmTeachJA.Instance.grd, frmClassJA.Instance.grd)
         Return g.Rows(r - 1).Cells((d - 1) * 6 + h - 1).Value
-    End Function
-
-    ''' <summary>
-    ''' Handles the next `times` modal windows: act runs on each (default: answer OK). Returns what
-    ''' each showed (caption | message).
-    ''' </summary>
-    Private Shared ReadOnly _answering As New List(Of Timer)
-
-    Private Shared Function OnModal(ByVal times As Integer, Optional ByVal act As Action(Of Form) = Nothing) As List(Of String)
-        Dim seen As New List(Of String)
-        Dim t As New Timer With {.Interval = 150}
-        _answering.Add(t)
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                   If f.Modal AndAlso f.Visible Then
-                                       t.Stop()
-                                       Dim fld = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       seen.Add(f.Text & "|" & If(fld Is Nothing, "", fld.GetValue(f)))
-                                       If act Is Nothing Then
-                                           f.DialogResult = DialogResult.OK : f.Close()
-                                       Else
-                                           act(f)
-                                       End If
-                                       times -= 1
-                                       If times > 0 Then t.Start()
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Return seen
     End Function
 
     ' Windows other tests left open are closed before and after each test.

@@ -30,14 +30,8 @@ Public Class GridTests
     End Sub
 
     Private Shared Sub MakeTimetable()
-        Define.gintDay = 5 : Define.gintHour = 6
+        TT.OpenWeek(5, 6)
         MainAndSub.gSPFlg = 0 : MainAndSub.gSPFlg2 = 0 : MainAndSub.GIntSortTypeOfNokori = 0
-        MainAndSub.gintKihon.Initialize()
-        For d As Integer = 1 To 5
-            For h As Integer = 1 To 6
-                MainAndSub.gintKihon.iNM(d, h) = 1
-            Next
-        Next
         Define.Class_Renamed = Tbl("1-1", "1-2") : Define.gintClass = 2
         Define.Room = Tbl("R1", "R2") : Define.gintRoom = 2
         Define.Lesson = Tbl("国語", "数学", "ＬＨＲ") : Define.gintLesson = 3
