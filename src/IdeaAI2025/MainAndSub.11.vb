@@ -147,6 +147,7 @@ Partial Module MainAndSub
                 End If
             Next
         Else
+            If r = True Then comb1.Enabled = r
             Exit Sub
         End If
 
@@ -202,6 +203,7 @@ Partial Module MainAndSub
                 End If
             Next
         Else
+            If r = True Then comb1.Enabled = r
             Exit Sub
         End If
 
@@ -466,6 +468,7 @@ Partial Module MainAndSub
                 End If
             Next
         Else
+            If r = True Then comb3.Enabled = r
             Exit Sub
         End If
 
