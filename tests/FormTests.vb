@@ -244,6 +244,9 @@ Public Class FormTests
         Assert.Single(seen)
         Assert.Equal("/tmp/dir/", MainAndSub.gstrGetPath)
         Assert.Equal("t.idex", MainAndSub.gstrGetFile)
+        ' The join (13), link (14) and split-output (-12) dialogs, cancelled, give nothing too.
+        AnswerModal(DialogResult.Cancel, 3)
+        Assert.Equal({"", "", ""}, {MainAndSub.fstrGetPathName(13, n), MainAndSub.fstrGetPathName(14, n), MainAndSub.fstrGetPathName(-12, n)})
         Dim p As String = "", f2 As String = ""
         MainAndSub.SeparatePathAndFile("C:\a\b.txt", p, f2)
         Assert.Equal({"C:\a\", "b.txt"}, {p, f2})

@@ -257,6 +257,7 @@ Partial Module MainAndSub
                     If MainForm.Instance.CmnDialogSave.ShowDialog(MainForm.Instance) = Windows.Forms.DialogResult.Cancel Then
                         fstrGetPathName = ""
                     Else
+                        MainForm.Instance.CmnDialogOpen.FileName = MainForm.Instance.CmnDialogSave.FileName
                         fstrGetPathName = MainForm.Instance.CmnDialogSave.FileName
                     End If
                 Case 13
@@ -272,9 +273,12 @@ Partial Module MainAndSub
                     MainForm.Instance.CmnDialogOpen.CheckFileExists = True
                     MainForm.Instance.CmnDialogOpen.CheckPathExists = True
                     MainForm.Instance.CmnDialogOpen.ShowReadOnly = False
-                    MainForm.Instance.CmnDialogOpen.ShowDialog()
-                    MainForm.Instance.CmnDialogSave.FileName = MainForm.Instance.CmnDialogOpen.FileName
-                    fstrGetPathName = MainForm.Instance.CmnDialogOpen.FileName
+                    If MainForm.Instance.CmnDialogOpen.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                        fstrGetPathName = ""
+                    Else
+                        MainForm.Instance.CmnDialogSave.FileName = MainForm.Instance.CmnDialogOpen.FileName
+                        fstrGetPathName = MainForm.Instance.CmnDialogOpen.FileName
+                    End If
                 Case 14
                     '時間割データファイル名を指定（連結）
                     MainForm.Instance.CmnDialogOpen.Title = "連結する時間割データファイル名を指定（入力）"
@@ -286,9 +290,12 @@ Partial Module MainAndSub
                     MainForm.Instance.CmnDialogOpen.CheckFileExists = True
                     MainForm.Instance.CmnDialogOpen.CheckPathExists = True
                     MainForm.Instance.CmnDialogOpen.ShowReadOnly = False
-                    MainForm.Instance.CmnDialogOpen.ShowDialog()
-                    MainForm.Instance.CmnDialogSave.FileName = MainForm.Instance.CmnDialogOpen.FileName
-                    fstrGetPathName = MainForm.Instance.CmnDialogOpen.FileName
+                    If MainForm.Instance.CmnDialogOpen.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                        fstrGetPathName = ""
+                    Else
+                        MainForm.Instance.CmnDialogSave.FileName = MainForm.Instance.CmnDialogOpen.FileName
+                        fstrGetPathName = MainForm.Instance.CmnDialogOpen.FileName
+                    End If
                 Case -2
                     '書き出し後、ファイル名判別  下位互換　.ide
                     MainForm.Instance.CmnDialogOpen.Title = "出力先のファイル名を指定"
@@ -463,6 +470,8 @@ Partial Module MainAndSub
                     '付加ファイルを分けて出力用（シリーズ対応）
                     MainForm.Instance.CmnDialogOpen.Title = "分割して出力する先のファイル名を指定"
                     MainForm.Instance.CmnDialogSave.Title = "分割して出力する先のファイル名を指定"
+                    MainForm.Instance.CmnDialogOpen.FileName = strFilename
+                    MainForm.Instance.CmnDialogSave.FileName = strFilename
                     MainForm.Instance.CmnDialogOpen.Filter = "時間割データ (*.idex)|*.idex|時間割データ (*.ide)|*.ide"
                     MainForm.Instance.CmnDialogSave.Filter = "時間割データ (*.idex)|*.idex|時間割データ (*.ide)|*.ide"
                     '標準で .idex とする
@@ -477,8 +486,12 @@ Partial Module MainAndSub
                     MainForm.Instance.CmnDialogOpen.CheckFileExists = True
                     MainForm.Instance.CmnDialogOpen.CheckPathExists = True
                     MainForm.Instance.CmnDialogSave.OverwritePrompt = True
-                    MainForm.Instance.CmnDialogSave.ShowDialog()
-                    fstrGetPathName = MainForm.Instance.CmnDialogSave.FileName
+                    If MainForm.Instance.CmnDialogSave.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                        fstrGetPathName = ""
+                    Else
+                        MainForm.Instance.CmnDialogOpen.FileName = MainForm.Instance.CmnDialogSave.FileName
+                        fstrGetPathName = MainForm.Instance.CmnDialogOpen.FileName
+                    End If
                 Case -16
                     'HTML形式データ書き込み
                     MainForm.Instance.CmnDialogOpen.Title = "出力先のHTMLファイル名を指定"
