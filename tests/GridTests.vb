@@ -229,6 +229,10 @@ Public Class GridTests
         Assert.Equal({1, 2, 1}, {Define.ClassSlots(1).intNum, Define.ClassSlots(2).intNum, Define.Sentaku(1).intNum})
         Assert.Equal("2:1:20", Cell(MainAndSub.InClass2020, 2, 2, 3))
         Assert.Equal("1:1:30", Cell(MainAndSub.InClass2020, 2, 3, 1))
+        ' a grid still holding group 3, deleted with group 2: the reference is dropped
+        MainAndSub.InClass2020(2).DDHH(3, 1).IntNKJH_AR(1).intNum = 3
+        MainAndSub.ReNumSJyugyo(Define.gintSJyugyo)
+        Assert.Equal("1:1:30", Cell(MainAndSub.InClass2020, 2, 3, 1))
     End Sub
 
     <Fact>

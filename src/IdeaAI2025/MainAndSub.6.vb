@@ -59,9 +59,9 @@ Partial Module MainAndSub
                             ' Only entries with intHOPT below 29 are renumbered here. Entries
                             ' above 29 belong to ReNumSJyugyo.
                             If InClass2020(I).DDHH(C, J).IntNKJH_AR(W).intHOPT < 29 Then
-                                ' A number above gintJyugyo is set to 0 rather than looked up in
+                                ' A number beyond TranTBL is set to 0 rather than looked up in
                                 ' TranTBL.
-                                If InClass2020(I).DDHH(C, J).IntNKJH_AR(W).intNum > gintJyugyo Then
+                                If InClass2020(I).DDHH(C, J).IntNKJH_AR(W).intNum > UBound(TranTBL) Then
                                     InClass2020(I).DDHH(C, J).IntNKJH_AR(W).intNum = 0
                                 Else
                                     InClass2020(I).DDHH(C, J).IntNKJH_AR(W).intNum = TranTBL(InClass2020(I).DDHH(C, J).IntNKJH_AR(W).intNum)
@@ -97,7 +97,7 @@ Partial Module MainAndSub
                     If InRoom2020(I).DDHH(C, J).IntNumZero > 0 Then
                         For W = 1 To InRoom2020(I).DDHH(C, J).IntNumZero
                             If InRoom2020(I).DDHH(C, J).IntNKJH_AR(W).intHOPT < 29 Then
-                                If InRoom2020(I).DDHH(C, J).IntNKJH_AR(W).intNum > gintJyugyo Then
+                                If InRoom2020(I).DDHH(C, J).IntNKJH_AR(W).intNum > UBound(TranTBL) Then
                                     InRoom2020(I).DDHH(C, J).IntNKJH_AR(W).intNum = 0
                                 Else
                                     InRoom2020(I).DDHH(C, J).IntNKJH_AR(W).intNum = TranTBL(InRoom2020(I).DDHH(C, J).IntNKJH_AR(W).intNum)
@@ -124,7 +124,7 @@ Partial Module MainAndSub
                     If InLesson2020(I).DDHH(C, J).IntNumZero > 0 Then
                         For W = 1 To InLesson2020(I).DDHH(C, J).IntNumZero
                             If InLesson2020(I).DDHH(C, J).IntNKJH_AR(W).intHOPT < 29 Then
-                                If InLesson2020(I).DDHH(C, J).IntNKJH_AR(W).intNum > gintJyugyo Then
+                                If InLesson2020(I).DDHH(C, J).IntNKJH_AR(W).intNum > UBound(TranTBL) Then
                                     InLesson2020(I).DDHH(C, J).IntNKJH_AR(W).intNum = 0
                                 Else
                                     InLesson2020(I).DDHH(C, J).IntNKJH_AR(W).intNum = TranTBL(InLesson2020(I).DDHH(C, J).IntNKJH_AR(W).intNum)
@@ -151,7 +151,7 @@ Partial Module MainAndSub
                     If InTeach2020(I).DDHH(C, J).IntNumZero > 0 Then
                         For W = 1 To InTeach2020(I).DDHH(C, J).IntNumZero
                             If InTeach2020(I).DDHH(C, J).IntNKJH_AR(W).intHOPT < 29 Then
-                                If InTeach2020(I).DDHH(C, J).IntNKJH_AR(W).intNum > gintJyugyo Then
+                                If InTeach2020(I).DDHH(C, J).IntNKJH_AR(W).intNum > UBound(TranTBL) Then
                                     InTeach2020(I).DDHH(C, J).IntNKJH_AR(W).intNum = 0
                                 Else
                                     InTeach2020(I).DDHH(C, J).IntNKJH_AR(W).intNum = TranTBL(InTeach2020(I).DDHH(C, J).IntNKJH_AR(W).intNum)
@@ -218,10 +218,10 @@ Partial Module MainAndSub
                     Call System.Array.Clear(ABCZAN, 0, ABCZAN.Length)
                     If InClass2020(i).DDHH(C, J).IntNumZero > 0 Then
                         For W = 1 To InClass2020(i).DDHH(C, J).IntNumZero
-                            ' Only entries with intHOPT above 29 are remapped. They are looked up
-                            ' in TranTBL without a range check.
+                            ' Only entries with intHOPT above 29 are remapped. A number beyond
+                            ' TranTBL becomes 0.
                             If InClass2020(i).DDHH(C, J).IntNKJH_AR(W).intHOPT > 29 Then
-                                InClass2020(i).DDHH(C, J).IntNKJH_AR(W).intNum = TranTBL(InClass2020(i).DDHH(C, J).IntNKJH_AR(W).intNum)
+                                InClass2020(i).DDHH(C, J).IntNKJH_AR(W).intNum = If(InClass2020(i).DDHH(C, J).IntNKJH_AR(W).intNum > UBound(TranTBL), 0, TranTBL(InClass2020(i).DDHH(C, J).IntNKJH_AR(W).intNum))
                             End If
                             If InClass2020(i).DDHH(C, J).IntNKJH_AR(W).intNum > 0 Then
                                 ABCZAN(0) = ABCZAN(0) - (ABCZAN(0) < 10)
@@ -244,7 +244,7 @@ Partial Module MainAndSub
                     If InRoom2020(i).DDHH(C, J).IntNumZero > 0 Then
                         For W = 1 To InRoom2020(i).DDHH(C, J).IntNumZero
                             If InRoom2020(i).DDHH(C, J).IntNKJH_AR(W).intHOPT > 29 Then
-                                InRoom2020(i).DDHH(C, J).IntNKJH_AR(W).intNum = TranTBL(InRoom2020(i).DDHH(C, J).IntNKJH_AR(W).intNum)
+                                InRoom2020(i).DDHH(C, J).IntNKJH_AR(W).intNum = If(InRoom2020(i).DDHH(C, J).IntNKJH_AR(W).intNum > UBound(TranTBL), 0, TranTBL(InRoom2020(i).DDHH(C, J).IntNKJH_AR(W).intNum))
                             End If
                             If InRoom2020(i).DDHH(C, J).IntNKJH_AR(W).intNum > 0 Then
                                 ABCZAN(0) = ABCZAN(0) - (ABCZAN(0) < 10)
@@ -267,7 +267,7 @@ Partial Module MainAndSub
                     If InLesson2020(i).DDHH(C, J).IntNumZero > 0 Then
                         For W = 1 To InLesson2020(i).DDHH(C, J).IntNumZero
                             If InLesson2020(i).DDHH(C, J).IntNKJH_AR(W).intHOPT > 29 Then
-                                InLesson2020(i).DDHH(C, J).IntNKJH_AR(W).intNum = TranTBL(InLesson2020(i).DDHH(C, J).IntNKJH_AR(W).intNum)
+                                InLesson2020(i).DDHH(C, J).IntNKJH_AR(W).intNum = If(InLesson2020(i).DDHH(C, J).IntNKJH_AR(W).intNum > UBound(TranTBL), 0, TranTBL(InLesson2020(i).DDHH(C, J).IntNKJH_AR(W).intNum))
                             End If
                             If InLesson2020(i).DDHH(C, J).IntNKJH_AR(W).intNum > 0 Then
                                 ABCZAN(0) = ABCZAN(0) - (ABCZAN(0) < 10)
@@ -290,7 +290,7 @@ Partial Module MainAndSub
                     If InTeach2020(i).DDHH(C, J).IntNumZero > 0 Then
                         For W = 1 To InTeach2020(i).DDHH(C, J).IntNumZero
                             If InTeach2020(i).DDHH(C, J).IntNKJH_AR(W).intHOPT > 29 Then
-                                InTeach2020(i).DDHH(C, J).IntNKJH_AR(W).intNum = TranTBL(InTeach2020(i).DDHH(C, J).IntNKJH_AR(W).intNum)
+                                InTeach2020(i).DDHH(C, J).IntNKJH_AR(W).intNum = If(InTeach2020(i).DDHH(C, J).IntNKJH_AR(W).intNum > UBound(TranTBL), 0, TranTBL(InTeach2020(i).DDHH(C, J).IntNKJH_AR(W).intNum))
                             End If
                             If InTeach2020(i).DDHH(C, J).IntNKJH_AR(W).intNum > 0 Then
                                 ABCZAN(0) = ABCZAN(0) - (ABCZAN(0) < 10)
