@@ -88,9 +88,12 @@ Public Class ModelTests
         Assert.Equal({4, 4}, {gintClass, gintRoom})
         Assert.Equal({"2-1", "21", "１年", "２年"}, {Class_Renamed(3).strName, Class_Renamed(3).strName2, Class_Renamed(1).strZoku1, Class_Renamed(3).strZoku1})
         Assert.Equal("2-2", Room(4).strName) : Assert.Equal(1, Room(4).intSchool)
+        MainAndSub.InClass2020(1).DDHH(1, 1).IntNumZero = 1
         MainAndSub.subMakeClassRoom(1, 1, "年", 2, 4, False, False)
         MainAndSub.subMakeClassRoomTK(0, 1, "", 1, 1, False)
         Assert.Equal({11, 10}, {gintClass, gintRoom})
+        ' Earlier classes keep their entries; each class has the room added with it, or none.
+        Assert.Equal({1, 0, 5, 10}, {MainAndSub.InClass2020(1).DDHH(1, 1).IntNumZero, Class_Renamed(5).intRoom, Class_Renamed(6).intRoom, Class_Renamed(11).intRoom})
         Assert.Equal({"1-1", "一年A", "M11", "31"}, {Class_Renamed(1).strName, Class_Renamed(5).strName, Class_Renamed(6).strName, Class_Renamed(11).strName})
         Assert.Equal({2, 3}, {Class_Renamed(6).intSchool, Class_Renamed(11).intSchool})
         Assert.Equal("中１年", Class_Renamed(6).strZoku1)
@@ -287,6 +290,11 @@ Public Class ModelTests
         MainAndSub.sComb2Set(col, "")
         Assert.Equal({"20", "７年"}, {CStr(col.Items.Count), CStr(col.Items(17))})
 
+        ' With nothing registered each list is left enabled.
+        gintTeach = 0 : gintLesson = 0
+        For Each fill As Action In {Sub() MainAndSub.sComb1Set(cb, ""), Sub() MainAndSub.sComb1LSNSet(cb, ""), Sub() MainAndSub.sComb3Set(cb, "")}
+            fill() : Assert.True(cb.Enabled)
+        Next
         tb.Text = "国語" & vbCrLf & "A"
         MainAndSub.Text_Sel(tb)
         Assert.Equal({"国語A", "3"}, {tb.Text, CStr(tb.SelectionLength)})

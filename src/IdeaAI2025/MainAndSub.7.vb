@@ -245,7 +245,7 @@ Partial Module MainAndSub
                     If Rti < 32 Then
                         Rti = Rti + 1
                     End If
-                    gstrColor(Rti) = Lesson(n).strZoku2
+                    gstrColor(Rti) = Trim(Lesson(n).strZoku2)
                     Lesson(n).lngColor = glngColorTBL(Rti)
                 End If
             End If
@@ -295,7 +295,7 @@ Partial Module MainAndSub
                     If Rti < 32 Then
                         Rti = Rti + 1
                     End If
-                    gstrColor(Rti) = Teach(n).strZoku2
+                    gstrColor(Rti) = Trim(Teach(n).strZoku2)
                     Teach(n).lngColor = glngColorTBL(Rti)
                 End If
             End If
@@ -471,9 +471,9 @@ Partial Module MainAndSub
                 ' strName2 leaves out strH.
                 Class_Renamed(gintClass).strName2 = StrConv(m & o, VbStrConv.Narrow, 1041)
 
-                ' This links the class to the room with the same number. That is the room added
-                ' below only if gintClass and gintRoom were equal at entry.
-                Class_Renamed(gintClass).intRoom = gintClass
+                ' This links the class to the room added for it below, or to none without
+                ' replaceRoom.
+                Class_Renamed(gintClass).intRoom = If(replaceRoom, gintRoom + 1, 0)
                 Class_Renamed(gintClass).intLEN = 1 '2020.10.11
                 ' Grades past GintNEN_MAX all get the attribute at index 16.
                 If i <= GintNEN_MAX Then

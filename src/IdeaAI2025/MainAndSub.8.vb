@@ -18,8 +18,8 @@ Partial Module MainAndSub
         ' Any runtime error from here on is skipped and the next statement runs. An out-of-range
         ' name index therefore leaves that name part empty instead of stopping.
         On Error Resume Next
-        ' InClass2020 is shrunk on every call and regrown entry by entry up to gintClass below.
-        ReDim InClass2020(1) : InitTbINand2(InClass2020)
+        ' InClass2020 is set up only when no class exists yet, and grown entry by entry below.
+        If gintClass = 0 Then ReDim InClass2020(1) : InitTbINand2(InClass2020)
         ' Rooms are wiped only when replaceRoom is set and no rooms exist yet. Otherwise new rooms
         ' are appended after the existing ones, and with replaceRoom False no rooms are added at
         ' all.
@@ -54,9 +54,8 @@ Partial Module MainAndSub
                 Class_Renamed(gintClass).strName1 = StrConv(Class_Renamed(gintClass).strName, VbStrConv.Narrow, 1041)
 
                 Class_Renamed(gintClass).strName2 = StrConv(strName1 & strName2, VbStrConv.Narrow, 1041)
-                ' Each class points to the room with its own index. That matches the room added
-                ' below only while gintRoom and gintClass were equal when the call began.
-                Class_Renamed(gintClass).intRoom = gintClass
+                ' Each class points to the room added for it below, or to none without replaceRoom.
+                Class_Renamed(gintClass).intRoom = If(replaceRoom, gintRoom + 1, 0)
                 Class_Renamed(gintClass).intLEN = 1
                 ' The first block takes gstrNEN(7) to gstrNEN(9) as its year label.
                 Class_Renamed(gintClass).strZoku1 = gstrNEN(6 + i)
@@ -105,7 +104,7 @@ Partial Module MainAndSub
                 If Narrowornot = True Then Class_Renamed(gintClass).strName = StrConv(strName1 & strH & strName2, VbStrConv.Narrow, 1041)
                 Class_Renamed(gintClass).strName1 = StrConv(Class_Renamed(gintClass).strName, VbStrConv.Narrow, 1041)
                 Class_Renamed(gintClass).strName2 = StrConv(strName1 & strName2, VbStrConv.Narrow, 1041)
-                Class_Renamed(gintClass).intRoom = gintClass
+                Class_Renamed(gintClass).intRoom = If(replaceRoom, gintRoom + 1, 0)
                 Class_Renamed(gintClass).intLEN = 1
                 ' The second block takes gstrNEN(10) to gstrNEN(12) as its year label.
                 Class_Renamed(gintClass).strZoku1 = gstrNEN(9 + i)
