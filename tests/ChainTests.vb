@@ -163,6 +163,23 @@ Public Class ChainTests
         Assert.Contains(TENAOSI.TeNA.Take(TENAOSI.TeNAMAX + 1), Function(n) n.BolEnd AndAlso n.intLEVEL = 1 AndAlso n.intDD = 2 AndAlso n.intHH = 2)
     End Sub
 
+    ' 講師モード with the day/hour limit on all lessons: X leaves (1,1) for P's cell, and P may not
+    ' take X's old cell, in band mode too.
+    <Fact>
+    Public Sub ChainsKeepOffTheRootsOldCellWhenLimited()
+        TT.Week(1, 2, 2)
+        Dim X = TT.Jyu(1, 1, 1, 1, 1) : TT.Put(X, 1, 1, 1)
+        Dim P = TT.Jyu(2, 2, 2, 1, 1) : TT.Put(P, 1, 1, 2)
+        MainAndSub.sJSSETALL(False)
+        TENAOSI.TeachTeNaMode = 1 : PrintSettings.gintOBIFLG = 1
+        LimitSettings.F_Bol_LimitDH = True : LimitSettings.F_Bol_LimitAll = True
+        Dim run = TT.Run(1, X, 1), anAri As New Define.AssignmentGrid(True), ANN, ANN2 As Integer
+        run.intSDD = 1 : run.intSHH = 1
+        TENAOSINEXT.STeianGONext(run, anAri, ANN, ANN2)
+        Dim nodes = TENAOSI.TeNA.Skip(1).Take(TENAOSI.TeNAMAX).ToList()
+        Assert.DoesNotContain(nodes, Function(n) n.intLEVEL = 2 AndAlso n.intDD = 1 AndAlso n.intHH = 1)
+    End Sub
+
     ' The rules of one cell: whole run must fit, lesson options, mask, group entries, chain refusal,
     ' and a cell the caller set to -1.
     <Fact>

@@ -17,6 +17,7 @@ Public MustInherit Class TestBase
         Next
         Define.gintDay = 0 : Define.gintHour = 0 : MainAndSub.GBolTextFile = False : TENAOSI.TenaTBLs = New TENAOSI.TenaTBL() {}
         Define2.GintLearnAnNOKORI = 0 : LimitSettings.GintLearnedSave = 0 : LimitSettings.LearnedSavePath = ""
+        LimitSettings.F_Bol_LimitDH = False : PrintSettings.gintOBIFLG = 0
         MainAndSub.subInitTBL()
     End Sub
 

@@ -218,7 +218,6 @@ Module TENAOSINEXT
         Loop
         AIgogo.gintCheckCHK = intCheckBAK
         Define.gintSIKO = intSIKOBAK
-        frmMsg.Instance.Timer2.Enabled = False
         frmMsg.Instance.Timer1.Enabled = False
         Define.gintDAME = 0
         ' gintCHUDAN 1 makes any running chain search return at once. It is cleared again below.
@@ -229,6 +228,7 @@ Module TENAOSINEXT
         Else
             AIgogo.gTimeUp = 0
         End If
+        frmMsg.Instance.Timer2.Enabled = False
         MainAndSub.sJSSETALL(False)
         frmTenall2.Instance.Timer1.Enabled = True
         frmMsg.Instance.Close()
@@ -731,48 +731,48 @@ Module TENAOSINEXT
             For Each ttxc In ttARNOT
                 Array.Clear(ttxc, 1, ttxc.Length - 1)
             Next
-
-            ' Unless F_Bol_LimitAll is set, only lessons related to the root lesson TELVL(1)
-            ' through the chosen class, room, lesson or teacher flags are kept off the root's
-            ' source slot, or off its whole source day when F_Int_LimitDHType is not 1.
-            If LimitSettings.F_Bol_LimitDH = True Then
-                Dim bolNG As Boolean = False
-                If LimitSettings.F_Bol_LimitAll = False Then
-                    If TENAOSI.TELVL(1).intSJ = 1 Then
-
-                        If wkTJ.intSJ = 1 Then
-                            bolNG = Define.ClassSlots(wkTJ.intNum).HasCRLTRelationships(wkTJ.intJnum, Define.ClassSlots(TENAOSI.TELVL(1).intNum), TENAOSI.TELVL(1).intJnum, 1, 1, LimitSettings.F_CRLT_LimitDHCRLT.intC > 0, LimitSettings.F_CRLT_LimitDHCRLT.intR > 0, LimitSettings.F_CRLT_LimitDHCRLT.intL > 0, LimitSettings.F_CRLT_LimitDHCRLT.intT > 0)
-                        Else
-                            bolNG = Define.Sentaku(wkTJ.intNum).HasCRLTRelationships(wkTJ.intJnum, Define.ClassSlots(TENAOSI.TELVL(1).intNum), TENAOSI.TELVL(1).intJnum, 2, 1, LimitSettings.F_CRLT_LimitDHCRLT.intC > 0, LimitSettings.F_CRLT_LimitDHCRLT.intR > 0, LimitSettings.F_CRLT_LimitDHCRLT.intL > 0, LimitSettings.F_CRLT_LimitDHCRLT.intT > 0)
-                        End If
-
-                    Else
-                        If wkTJ.intSJ = 1 Then
-                            bolNG = Define.ClassSlots(wkTJ.intNum).HasCRLTRelationships(wkTJ.intJnum, Define.Sentaku(TENAOSI.TELVL(1).intNum), TENAOSI.TELVL(1).intJnum, 1, 2, LimitSettings.F_CRLT_LimitDHCRLT.intC > 0, LimitSettings.F_CRLT_LimitDHCRLT.intR > 0, LimitSettings.F_CRLT_LimitDHCRLT.intL > 0, LimitSettings.F_CRLT_LimitDHCRLT.intT > 0)
-                        Else
-                            bolNG = Define.Sentaku(wkTJ.intNum).HasCRLTRelationships(wkTJ.intJnum, Define.Sentaku(TENAOSI.TELVL(1).intNum), TENAOSI.TELVL(1).intJnum, 2, 2, LimitSettings.F_CRLT_LimitDHCRLT.intC > 0, LimitSettings.F_CRLT_LimitDHCRLT.intR > 0, LimitSettings.F_CRLT_LimitDHCRLT.intL > 0, LimitSettings.F_CRLT_LimitDHCRLT.intT > 0)
-                        End If
-
-                    End If
-                Else
-                    bolNG = True
-                End If
-                If bolNG = True Then
-                    If LimitSettings.F_Int_LimitDHType = 1 Then
-                        ttARNOT(TENAOSI.TELVL(1).intSDD)(TENAOSI.TELVL(1).intSHH).RType = -1
-                    Else
-                        For k = 1 To Define.gintHour
-                            ttARNOT(TENAOSI.TELVL(1).intSDD)(k).RType = -1
-                        Next
-                    End If
-                End If
-            End If
         Else
             ttARNOT = Array.ConvertAll(ttARNOT, Function(wkAR)
                                                     wkAR = Array.ConvertAll(wkAR, Function(wkCell) New LimitSettings.INMSet(True))
                                                     wkAR(0).RType = -1
                                                     Return wkAR
                                                 End Function)
+        End If
+
+        ' Unless F_Bol_LimitAll is set, only lessons related to the root lesson TELVL(1)
+        ' through the chosen class, room, lesson or teacher flags are kept off the root's
+        ' source slot, or off its whole source day when F_Int_LimitDHType is not 1.
+        If LimitSettings.F_Bol_LimitDH = True Then
+            Dim bolNG As Boolean = False
+            If LimitSettings.F_Bol_LimitAll = False Then
+                If TENAOSI.TELVL(1).intSJ = 1 Then
+
+                    If wkTJ.intSJ = 1 Then
+                        bolNG = Define.ClassSlots(wkTJ.intNum).HasCRLTRelationships(wkTJ.intJnum, Define.ClassSlots(TENAOSI.TELVL(1).intNum), TENAOSI.TELVL(1).intJnum, 1, 1, LimitSettings.F_CRLT_LimitDHCRLT.intC > 0, LimitSettings.F_CRLT_LimitDHCRLT.intR > 0, LimitSettings.F_CRLT_LimitDHCRLT.intL > 0, LimitSettings.F_CRLT_LimitDHCRLT.intT > 0)
+                    Else
+                        bolNG = Define.Sentaku(wkTJ.intNum).HasCRLTRelationships(wkTJ.intJnum, Define.ClassSlots(TENAOSI.TELVL(1).intNum), TENAOSI.TELVL(1).intJnum, 2, 1, LimitSettings.F_CRLT_LimitDHCRLT.intC > 0, LimitSettings.F_CRLT_LimitDHCRLT.intR > 0, LimitSettings.F_CRLT_LimitDHCRLT.intL > 0, LimitSettings.F_CRLT_LimitDHCRLT.intT > 0)
+                    End If
+
+                Else
+                    If wkTJ.intSJ = 1 Then
+                        bolNG = Define.ClassSlots(wkTJ.intNum).HasCRLTRelationships(wkTJ.intJnum, Define.Sentaku(TENAOSI.TELVL(1).intNum), TENAOSI.TELVL(1).intJnum, 1, 2, LimitSettings.F_CRLT_LimitDHCRLT.intC > 0, LimitSettings.F_CRLT_LimitDHCRLT.intR > 0, LimitSettings.F_CRLT_LimitDHCRLT.intL > 0, LimitSettings.F_CRLT_LimitDHCRLT.intT > 0)
+                    Else
+                        bolNG = Define.Sentaku(wkTJ.intNum).HasCRLTRelationships(wkTJ.intJnum, Define.Sentaku(TENAOSI.TELVL(1).intNum), TENAOSI.TELVL(1).intJnum, 2, 2, LimitSettings.F_CRLT_LimitDHCRLT.intC > 0, LimitSettings.F_CRLT_LimitDHCRLT.intR > 0, LimitSettings.F_CRLT_LimitDHCRLT.intL > 0, LimitSettings.F_CRLT_LimitDHCRLT.intT > 0)
+                    End If
+
+                End If
+            Else
+                bolNG = True
+            End If
+            If bolNG = True Then
+                If LimitSettings.F_Int_LimitDHType = 1 Then
+                    ttARNOT(TENAOSI.TELVL(1).intSDD)(TENAOSI.TELVL(1).intSHH).RType = -1
+                Else
+                    For k = 1 To Define.gintHour
+                        ttARNOT(TENAOSI.TELVL(1).intSDD)(k).RType = -1
+                    Next
+                End If
+            End If
         End If
 
         ' Below depth 7 the blocker cap is fixed at 1.
@@ -875,10 +875,10 @@ Module TENAOSINEXT
                                 Define.gintSIKO = Define.gintSIKO - CShort(Define.gintSIKO = TENAOSI.giSikoBAK) * 3
                             End If
                             STeianGoNext2(chNH, ANN2, 0, Automode, True)
-                            ' Undoes the +3 above once the stack is empty again. Example: 11 goes
-                            ' back to 8. gintSIKO must be back at baseline before the next cell
-                            ' uses it.
-                            If StackCount = 0 AndAlso TENAOSI.giSikoBAK < Define.gintSIKO Then
+                            ' Undoes the +3 above once the stack is empty again, only when it was
+                            ' added. Example: 11 goes back to 8. gintSIKO must be back at baseline
+                            ' before the next cell uses it.
+                            If StackCount = 0 AndAlso TENAOSI.giSikoBAK + 3 = Define.gintSIKO Then
                                 IsStackTry = False
                                 Define.gintSIKO = Define.gintSIKO + CShort(Not Define.gintSIKO = TENAOSI.giSikoBAK) * 3
                             End If
