@@ -613,7 +613,9 @@ Namespace IdeaAI2025
             ' built, so the drag cursor matches the normal pointer size whatever size the icon
             ' resource has.
             myBitmap = New System.Drawing.Bitmap(Windows.Forms.Cursors.Default.Size.Width, Windows.Forms.Cursors.Default.Size.Height)
-            System.Drawing.Graphics.FromImage(myBitmap).DrawImage(CURico.ToBitmap, 0, 0, Windows.Forms.Cursors.Default.Size.Width, Windows.Forms.Cursors.Default.Size.Height)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(myBitmap)
+                g.DrawImage(CURico.ToBitmap, 0, 0, Windows.Forms.Cursors.Default.Size.Width, Windows.Forms.Cursors.Default.Size.Height)
+            End Using
             CurBring = New Cursor(myBitmap.GetHicon)
         End Sub
     End Module

@@ -315,6 +315,7 @@ Partial Module MainAndSub
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(MainForm.Instance, ex.Message, "エラーメッセージ", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Public Sub SetREPandTena()
