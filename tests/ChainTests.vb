@@ -161,23 +161,29 @@ Public Class ChainTests
         Assert.Equal(before, TT.State())
         Assert.Equal(0, anAri.iNM(2, 2))
         Assert.Contains(TENAOSI.TeNA.Take(TENAOSI.TeNAMAX + 1), Function(n) n.BolEnd AndAlso n.intLEVEL = 1 AndAlso n.intDD = 2 AndAlso n.intHH = 2)
-    End Sub
 
-    ' 講師モード with the day/hour limit on all lessons: X leaves (1,1) for P's cell, and P may not
-    ' take X's old cell, in band mode too.
-    <Fact>
-    Public Sub ChainsKeepOffTheRootsOldCellWhenLimited()
+        ' With one lesson left the search may go two levels deeper than gintSIKO (4), and stays so after
+        ' trying a chain that lifted two lessons at once: X to (2,2) moves five lessons in turn.
+        TT.Week(2, 4, 6)
+        X = TT.Jyu(1, 1, 1, 1, 1)
+        For Each s In "5113 6122 2114 2313 1221 3413 5124 2521 1111 2522 5421 3112".Split(" "c)  ' class, teacher, day, hour
+            TT.Put(TT.Jyu(Val(s(0)), Val(s(0)), Val(s(1)), Val(s(1)), 1), 1, Val(s(2)), Val(s(3)))
+        Next
+        MainAndSub.sJSSETALL(False)
+        TENAOSINEXT.STeianGONext(TT.Run(1, X, 1), anAri, ANN, ANN2)
+        Assert.Contains(TENAOSI.TeNA.Skip(1).Take(TENAOSI.TeNAMAX), Function(n) n.intLEVEL = 6 AndAlso n.BolEnd)
+
+        ' 講師モード with the day/hour limit on all lessons: X leaves (1,1) for P's cell, and P may not
+        ' take X's old cell, in band mode too.
         TT.Week(1, 2, 2)
-        Dim X = TT.Jyu(1, 1, 1, 1, 1) : TT.Put(X, 1, 1, 1)
-        Dim P = TT.Jyu(2, 2, 2, 1, 1) : TT.Put(P, 1, 1, 2)
+        X = TT.Jyu(1, 1, 1, 1, 1) : TT.Put(X, 1, 1, 1)
+        P = TT.Jyu(2, 2, 2, 1, 1) : TT.Put(P, 1, 1, 2)
         MainAndSub.sJSSETALL(False)
         TENAOSI.TeachTeNaMode = 1 : PrintSettings.gintOBIFLG = 1
         LimitSettings.F_Bol_LimitDH = True : LimitSettings.F_Bol_LimitAll = True
-        Dim run = TT.Run(1, X, 1), anAri As New Define.AssignmentGrid(True), ANN, ANN2 As Integer
-        run.intSDD = 1 : run.intSHH = 1
+        run = TT.Run(1, X, 1) : run.intSDD = 1 : run.intSHH = 1
         TENAOSINEXT.STeianGONext(run, anAri, ANN, ANN2)
-        Dim nodes = TENAOSI.TeNA.Skip(1).Take(TENAOSI.TeNAMAX).ToList()
-        Assert.DoesNotContain(nodes, Function(n) n.intLEVEL = 2 AndAlso n.intDD = 1 AndAlso n.intHH = 1)
+        Assert.DoesNotContain(TENAOSI.TeNA.Skip(1).Take(TENAOSI.TeNAMAX), Function(n) n.intLEVEL = 2 AndAlso n.intDD = 1 AndAlso n.intHH = 1)
     End Sub
 
     ' The rules of one cell: whole run must fit, lesson options, mask, group entries, chain refusal,
