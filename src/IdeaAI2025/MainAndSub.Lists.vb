@@ -1,14 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-
-Imports IdeaAI2025.DefineGrp
 Imports IdeaAI2025.Define
-
-Imports IdeaAI2025.DefineMember
-Imports IdeaAI2025.DefineMiseban
-Imports IdeaAI2025.DefineLesson
-Imports IdeaAI2025.DefineVer1
 
 Namespace IdeaAI2025
 Partial Module MainAndSub

@@ -5,8 +5,6 @@ Imports System.Runtime.InteropServices
 Imports System
 Imports System.Reflection
 Imports Microsoft.VisualBasic.CallType
-Imports Constants.CONSTANTS
-Imports IdeaAI2025T
 Imports System.Drawing.Imaging
 Imports Timer = System.Timers.Timer
 
