@@ -44,7 +44,6 @@ Partial Module MainAndSub
                 If istrC = 4 Or istrC = 5 Or istrC = 6 Or istrC = 7 Then strName2 = strName2 & gstrNumAB(j)
                 gintClass = gintClass + 1
                 ReDim Preserve InClass2020(gintClass) : InClass2020(gintClass).Initialize()
-                ReDim Preserve InClass2020(gintClass) : InClass2020(gintClass).Initialize()
                 ReDim Preserve Class_Renamed(gintClass) : Class_Renamed(gintClass).Initialize()
                 Class_Renamed(gintClass).intNum = gintClass
                 ' strName puts strH between the year part and the class part. strName2 leaves strH
@@ -67,7 +66,6 @@ Partial Module MainAndSub
                 If replaceRoom = True Then
                     gintRoom = gintRoom + 1
                     ReDim Preserve Room(gintRoom) : Room(gintRoom).Initialize()
-                    ReDim Preserve InRoom2020(gintRoom) : InRoom2020(gintRoom).Initialize()
                     ReDim Preserve InRoom2020(gintRoom) : InRoom2020(gintRoom).Initialize()
                     Room(gintRoom).intNum = gintRoom
                     Room(gintRoom).strName = strName1 & strH & strName2
@@ -97,7 +95,6 @@ Partial Module MainAndSub
                 If istrC = 4 Or istrC = 5 Or istrC = 6 Or istrC = 7 Then strName2 = strName2 & gstrNumAB(j)
                 gintClass = gintClass + 1
                 ReDim Preserve InClass2020(gintClass) : InClass2020(gintClass).Initialize()
-                ReDim Preserve InClass2020(gintClass) : InClass2020(gintClass).Initialize()
                 ReDim Preserve Class_Renamed(gintClass) : Class_Renamed(gintClass).Initialize()
                 Class_Renamed(gintClass).intNum = gintClass
                 Class_Renamed(gintClass).strName = strName1 & strH & strName2
@@ -116,7 +113,6 @@ Partial Module MainAndSub
                 If replaceRoom = True Then
                     gintRoom = gintRoom + 1
                     ReDim Preserve Room(gintRoom) : Room(gintRoom).Initialize()
-                    ReDim Preserve InRoom2020(gintRoom) : InRoom2020(gintRoom).Initialize()
                     ReDim Preserve InRoom2020(gintRoom) : InRoom2020(gintRoom).Initialize()
                     Room(gintRoom).intNum = gintRoom
                     Room(gintRoom).strName = strName1 & strH & strName2

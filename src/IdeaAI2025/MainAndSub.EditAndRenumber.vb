@@ -134,7 +134,6 @@ ByVal sOPT As String, ByVal FDflg As Integer)
         MainForm.Instance.popCPASTE.Enabled = True
         popClass = Class_Renamed(popCINDEX).Clones
         popInClass = InClass2020(popCINDEX).Clones
-        popInClass = InClass2020(popCINDEX).Clones
         MainForm.Instance.popCCUT.Enabled = True
         MainForm.Instance.popCINS.Text = "挿入"
         cutCFLG = 1
@@ -150,7 +149,6 @@ ByVal sOPT As String, ByVal FDflg As Integer)
             For i = popCINDEX + 1 To gintClass
                 sItteC(i - 1)
                 Class_Renamed(i - 1) = Class_Renamed(i).Clones
-                InClass2020(i - 1) = InClass2020(i).Clones
                 InClass2020(i - 1) = InClass2020(i).Clones
             Next
             sItteC(gintClass) : gintClass -= 1
