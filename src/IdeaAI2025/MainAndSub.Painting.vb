@@ -13,7 +13,6 @@ Namespace IdeaAI2025
 Partial Module MainAndSub
 
     Public Sub SsortNokori(ByVal index As Integer)
-        Dim I As Integer
         Select Case (index)
             ' Index 0 leaves NOKORI unchanged and unsized.
             Case 0
@@ -63,12 +62,9 @@ Partial Module MainAndSub
         Dim I As Integer
         Dim J As Integer
         Dim K As Integer
-        Dim L As Integer
         Dim M As Integer
         Dim N As Integer
-        Dim O As Integer
         Dim P As Integer
-        Dim KOMI As Integer
         Dim KOMAflg As Integer
 
         '****************************************************************************************
@@ -170,11 +166,9 @@ t_Next01:
         Dim I As Integer
         Dim J As Integer
         Dim K As Integer
-        Dim L As Integer
         Dim M As Integer
         Dim N As Integer
         Dim O As Integer
-        Dim P As Integer
         Dim tenaFlg As Integer
         Dim KOMAflg As Integer
 
@@ -274,9 +268,8 @@ t_Next01:
     Public Function Find_frmTenav3(ByVal findbyindex As Integer, ByVal findbytblv As TENAOSI.TenaTBL()) As Integer
         Try
             '既存のフォーム存在確認
-            Dim findtblv As TENAOSI.TenaTBL() = findbytblv
             ' A null or empty table never matches, so 0 is returned without scanning.
-            If findtblv Is Nothing OrElse findtblv.Length = 0 Then Return 0
+            If findbytblv Is Nothing OrElse findbytblv.Length = 0 Then Return 0
             If MainForm.Instance.MdiChildren IsNot Nothing Then
                 For Each child As Form In MainForm.Instance.MdiChildren
                     If child.Name = "frmTenav3" Then
@@ -284,12 +277,12 @@ t_Next01:
                         Dim frm As frmTenav3 = child
                         '内部データのチェック
                         Dim tenaViewOfTheHost As Boolean = False
-                        If findtblv IsNot Nothing AndAlso
+                        If findbytblv IsNot Nothing AndAlso
                            frm.Tenav3tblVI IsNot Nothing AndAlso
-                           findtblv.Length = frm.Tenav3tblVI.Length Then
+                           findbytblv.Length = frm.Tenav3tblVI.Length Then
                             ' Order is not compared. Every element only has to appear somewhere in
                             ' the form's table, and the lengths must match.
-                            tenaViewOfTheHost = Array.TrueForAll(findtblv, Function(tena) frm.Tenav3tblVI.Contains(tena))
+                            tenaViewOfTheHost = Array.TrueForAll(findbytblv, Function(tena) frm.Tenav3tblVI.Contains(tena))
                         End If
                         ' Returns 1 for a match on a positive IndexOfShitei and 2 for a match
                         ' where both indexes are 0. The first matching form wins.

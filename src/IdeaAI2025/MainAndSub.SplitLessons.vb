@@ -35,8 +35,7 @@ Partial Module MainAndSub
         Call sItteJ(gintJyugyo) '複数指導
 
         ClassSlots(gintJyugyo).numMAX = 0
-        Dim cts As Integer = ClassSlots(JJ).numMAX
-        For N = 1 To cts
+        For N = 1 To ClassSlots(JJ).numMAX
             ClassSlots(gintJyugyo).intDnum(N) = 0
             ClassSlots(gintJyugyo).intHnum(N) = 0
             ClassSlots(gintJyugyo).intNKJH(N).intJnum = 0
@@ -83,8 +82,6 @@ Partial Module MainAndSub
         Dim N As Integer
         Dim NN As Integer
         Dim checkSPLITC As Integer
-        Dim X As Integer
-        Dim y As Integer
 
         '分割処理
         'JJ　　　　対象教科
@@ -110,8 +107,7 @@ Partial Module MainAndSub
         Call sItteJ(gintJyugyo) '複数指導
 
         ClassSlots(gintJyugyo).numMAX = 0
-        Dim cts As Integer = ClassSlots(JJ).numMAX
-        For N = 1 To cts
+        For N = 1 To ClassSlots(JJ).numMAX
             ClassSlots(gintJyugyo).intDnum(N) = 0
             ClassSlots(gintJyugyo).intHnum(N) = 0
             ClassSlots(gintJyugyo).intNKJH(N).intJnum = 0
@@ -144,11 +140,8 @@ Partial Module MainAndSub
         Next N
         ClassSlots(JJ).numMAX = ClassSlots(JJ).numMAX - checkSPLITC
 
-        X = 10
-        y = 10
         ClassSlots(JJ).intNKJH(0).intJnum = 0
-        Dim cts2 As Integer = ClassSlots(JJ).numMAX
-        For N = 1 To cts2
+        For N = 1 To ClassSlots(JJ).numMAX
             ' A run is numbered by the position of its first entry. An entry with the same intDnum
             ' as the previous one and an intHnum one higher joins the previous entry's run.
             ClassSlots(JJ).intNKJH(N).intJnum = N
@@ -484,7 +477,6 @@ Partial Module MainAndSub
 
         Dim strTTNg As String
         Dim strTTKen As String
-        Dim rtn As String
 
         If TT <= 0 Or TT > gintTeach Then Return ""
 
@@ -566,9 +558,7 @@ Partial Module MainAndSub
             strTTKen = "先生:" & Trim(Teach(TT).strName) & vbCrLf & strTTNg
         End If
 
-        rtn = strTTKen
-
-        Return rtn
+        Return strTTKen
 
     End Function
 

@@ -471,7 +471,6 @@ Module TENAOSINEXT
                                                            End Function)
                                     End If
                                     intUcnt = intUcnt + 1
-                                    Dim bakInt As Integer = KK + chNH.intJnum - chNH.intKnum
                                     For i = 0 To intCVs - 1
                                         If i = 0 Then
                                             '詰められない場合の診断です
