@@ -217,9 +217,9 @@ ByVal sOPT As String, ByVal FDflg As Integer)
     Sub ReNumClass(Optional forbidsetall As Boolean = False)
         Dim i As Integer, j As Integer
 
-        Dim cash As Integer
+        Dim intDAMEBAK As Integer
         ' gintDAME is held at 1 while renumbering and restored at the end.
-        cash = gintDAME : gintDAME = 1
+        intDAMEBAK = gintDAME : gintDAME = 1
         If Define.BackFLG = 0 Then
             sItteC(0) : If gintJyugyo > 0 Then sItteJ(0)
             If gintSJyugyo > 0 Then sItteS(0)
@@ -267,7 +267,7 @@ ByVal sOPT As String, ByVal FDflg As Integer)
             End If
         Next
         TranTBL = Nothing
-        gintDAME = cash
+        gintDAME = intDAMEBAK
         ' forbidsetall skips the final sJSSETALL calls.
         If Not forbidsetall Then
             sJSSETALL(True)
@@ -277,8 +277,8 @@ ByVal sOPT As String, ByVal FDflg As Integer)
 
     Sub ReNumRoom(Optional forbidsetall As Boolean = False)
         Dim i As Integer, j As Integer
-        Dim cash As Integer
-        cash = gintDAME : gintDAME = 1
+        Dim intDAMEBAK As Integer
+        intDAMEBAK = gintDAME : gintDAME = 1
         If Define.BackFLG = 0 Then
             sItteR(0)
             If gintClass > 0 Then sItteC(0)
@@ -334,7 +334,7 @@ ByVal sOPT As String, ByVal FDflg As Integer)
             End If
         Next
         TranTBL = Nothing
-        gintDAME = cash
+        gintDAME = intDAMEBAK
         If Not forbidsetall Then
             sJSSETALL(True)
             sJSSETALL(True)
@@ -342,8 +342,8 @@ ByVal sOPT As String, ByVal FDflg As Integer)
     End Sub
 
     Sub ReNumTeach()
-        Dim cash As Integer
-        cash = gintDAME : gintDAME = 1
+        Dim intDAMEBAK As Integer
+        intDAMEBAK = gintDAME : gintDAME = 1
         Dim i As Integer, j As Integer
         If Define.BackFLG = 0 Then
             sItteT(0)
@@ -382,7 +382,7 @@ ByVal sOPT As String, ByVal FDflg As Integer)
             End If
         Next
         TranTBL = Nothing
-        gintDAME = cash
+        gintDAME = intDAMEBAK
         sJSSETALL(True)
         sJSSETALL(True)
     End Sub

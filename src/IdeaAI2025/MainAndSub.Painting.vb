@@ -276,20 +276,20 @@ t_Next01:
                         '異種フォーム混入対策
                         Dim frm As frmTenav3 = child
                         '内部データのチェック
-                        Dim tenaViewOfTheHost As Boolean = False
+                        Dim bolSameTbl As Boolean = False
                         If findbytblv IsNot Nothing AndAlso
                            frm.Tenav3tblVI IsNot Nothing AndAlso
                            findbytblv.Length = frm.Tenav3tblVI.Length Then
                             ' Order is not compared. Every element only has to appear somewhere in
                             ' the form's table, and the lengths must match.
-                            tenaViewOfTheHost = Array.TrueForAll(findbytblv, Function(tena) frm.Tenav3tblVI.Contains(tena))
+                            bolSameTbl = Array.TrueForAll(findbytblv, Function(tena) frm.Tenav3tblVI.Contains(tena))
                         End If
                         ' Returns 1 for a match on a positive IndexOfShitei and 2 for a match
                         ' where both indexes are 0. The first matching form wins.
-                        If frm.IndexOfShitei > 0 AndAlso findbyindex = frm.IndexOfShitei AndAlso tenaViewOfTheHost Then
+                        If frm.IndexOfShitei > 0 AndAlso findbyindex = frm.IndexOfShitei AndAlso bolSameTbl Then
                             frm.BringToFront()
                             Return 1
-                        ElseIf findbyindex = 0 AndAlso frm.IndexOfShitei = 0 AndAlso tenaViewOfTheHost Then
+                        ElseIf findbyindex = 0 AndAlso frm.IndexOfShitei = 0 AndAlso bolSameTbl Then
                             frm.BringToFront()
                             Return 2
                         End If

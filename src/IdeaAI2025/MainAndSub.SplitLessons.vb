@@ -276,7 +276,7 @@ Partial Module MainAndSub
         Dim N As Integer
         Dim H As Integer
         Dim b(40) As Integer
-        Dim ｂ2(40) As Integer
+        Dim b2(40) As Integer
         Dim G As Integer
         Dim Wno As Integer
         Dim y As Integer
@@ -327,7 +327,7 @@ Partial Module MainAndSub
             End If
         Next H
         G = 1
-        ｂ2(0) = s2.intCRLTMAX
+        b2(0) = s2.intCRLTMAX
         For H = 1 To s2.intCRLTMAX
             Select Case SFlg
                 Case 1
@@ -341,27 +341,27 @@ Partial Module MainAndSub
             End Select
             If G > 1 Then
                 For N = 1 To G - 1
-                    If ｂ2(N) = Wno Then
+                    If b2(N) = Wno Then
                         Wno = 0
                         Exit For
                     End If
-                    If ｂ2(N) > Wno Then
+                    If b2(N) > Wno Then
                         ' Wno挿入処理
                         For y = G - 1 To N Step -1
-                            ｂ2(y + 1) = ｂ2(y)
+                            b2(y + 1) = b2(y)
                         Next y
-                        ｂ2(N) = Wno
+                        b2(N) = Wno
                         Exit For
                     End If
-                    If N = G - 1 And Wno > ｂ2(N) Then
-                        ｂ2(N + 1) = Wno
+                    If N = G - 1 And Wno > b2(N) Then
+                        b2(N + 1) = Wno
                     End If
                 Next N
                 If Wno <> 0 Then
                     G = G + 1
                 End If
             Else
-                ｂ2(1) = Wno
+                b2(1) = Wno
                 G = G + 1
             End If
         Next H
@@ -373,19 +373,19 @@ Partial Module MainAndSub
         ' Fresh local arrays are zero, so the position after the shorter list reads 0. Scanning to
         ' the smaller intCRLTMAX + 1 always reaches that position, because a distinct count never
         ' exceeds intCRLTMAX.
-        If b(0) > ｂ2(0) Then
-            G = ｂ2(0) + 1
+        If b(0) > b2(0) Then
+            G = b2(0) + 1
         Else
             G = b(0) + 1
         End If
         For H = 1 To G
             If b(H) > 0 Then
-                If ｂ2(H) > 0 Then
-                    If b(H) > ｂ2(H) Then
+                If b2(H) > 0 Then
+                    If b(H) > b2(H) Then
                         funSComp = 1
                         Exit For
                     End If
-                    If b(H) < ｂ2(H) Then
+                    If b(H) < b2(H) Then
                         Exit For
                     End If
                 Else
@@ -397,7 +397,7 @@ Partial Module MainAndSub
                 End If
             Else
                 ' Both lists ended together with equal values, so intNum breaks the tie.
-                If ｂ2(H) = 0 Then
+                If b2(H) = 0 Then
                     If s2.intNum < s1.intNum Then
                         funSComp = 1
                         Exit For

@@ -101,7 +101,7 @@ Partial Module MainAndSub
 
         ' Children are disabled first so nothing can be edited while the closing loop runs.
         Array.ForEach(MainForm.Instance.MdiChildren, Sub(Aform As Form) Aform.Enabled = False)
-Re_Chack:
+Re_Check:
         ' Closing a form changes OpenForms, so the loop starts again from the top after each close
         ' rather than continuing the enumeration. It ends only when no visible form other than the
         ' main form remains.
@@ -111,7 +111,7 @@ Re_Chack:
                     aobj.Close()
                     ' Lets the close finish before OpenForms is read again.
                     Application.DoEvents()
-                    GoTo Re_Chack
+                    GoTo Re_Check
                 End If
             End If
         Next
