@@ -12,10 +12,9 @@ Partial Module MainAndSub
     Public Sub subHELPOpen(ByVal iD As String)
 
         Try
-            '파일 존재 확인
             'ファイルが存在するかのチェック
 
-            '상세 가이드 파일을 사용
+            '詳細ガイドのファイルを使用
             If File.Exists(GstrAplPath & "\詳細ガイド.pdf") = False Then
                 MessageBox.Show(MainForm.Instance, "ヘルプ用のファイルが見つかりません。再インストールにより復旧してください。")
                 Exit Sub
@@ -44,7 +43,7 @@ Partial Module MainAndSub
 
             PRCHelp = New System.Diagnostics.Process
 
-            '상세 가이드 파일을 사용
+            '詳細ガイドのファイルを使用
             PINFHelp = New System.Diagnostics.ProcessStartInfo(GstrAplPath & "\詳細ガイド.pdf")
 
             PINFHelp.WindowStyle = ProcessWindowStyle.Normal
@@ -57,7 +56,7 @@ Partial Module MainAndSub
             ' stops that from being reported as a failed open after the guide has already been
             ' shown.
             Try
-                '헬프 파일의 프로세스 ID 저장
+                'ヘルプを開いたプロセスの名前を保存
                 GstrNameOfHelpP = PRCHelp.ProcessName
                 ' Stored under the user settings so the viewer window can be found again in a
                 ' later session.
