@@ -1,5 +1,5 @@
 Namespace IdeaAI2025
-Module basLogging
+Module basPrnTable
 
     ''' <summary>
     ''' All three stay Nothing until ReDim, so check before calling UBound.
