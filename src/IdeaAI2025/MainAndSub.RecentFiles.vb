@@ -20,7 +20,7 @@ Partial Module MainAndSub
             strName = GetSetting("ideaAI2025T", "Recent", CStr(i), "")
             'ファイルメニューに　追加する
             MainForm.Instance.menuFile.DropDownItems.Insert(i + 11, New System.Windows.Forms.ToolStripMenuItem(strName))
-            MainForm.Instance.menuFile.DropDownItems.Item(i + 11).MergeIndex = CInt(i)
+            MainForm.Instance.menuFile.DropDownItems.Item(i + 11).MergeIndex = i
             MainForm.Instance.menuFile.DropDownItems.Item(i + 11).Name = "MRecent" & i.ToString
             ' Removing first keeps a single handler when the list is rebuilt.
             RemoveHandler MainForm.Instance.menuFile.DropDownItems.Item(i + 11).Click, AddressOf MainForm.Instance.MRecent_Click

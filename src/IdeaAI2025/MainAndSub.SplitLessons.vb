@@ -60,7 +60,7 @@ Partial Module MainAndSub
                     ClassSlots(JJ).intDnum(N) = ClassSlots(JJ).intDnum(N + checkSPLITC)
                     ClassSlots(JJ).intHnum(N) = ClassSlots(JJ).intHnum(N + checkSPLITC)
                     ClassSlots(JJ).intNKJH(N).intHOPT = ClassSlots(JJ).intNKJH(N + checkSPLITC).intHOPT
-                    ClassSlots(JJ).intNKJH(N).intJnum = CShort(ClassSlots(JJ).intNKJH(N + checkSPLITC).intJnum - checkSPLITC)
+                    ClassSlots(JJ).intNKJH(N).intJnum = ClassSlots(JJ).intNKJH(N + checkSPLITC).intJnum - checkSPLITC
                 Else
                     ClassSlots(JJ).intDnum(N) = 0
                     ClassSlots(JJ).intHnum(N) = 0

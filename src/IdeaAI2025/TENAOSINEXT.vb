@@ -671,7 +671,7 @@ Module TENAOSINEXT
                 ' CShort(True) is -1 and this branch needs gintSIKO >= 6. So the result is 5 when
                 ' gintSIKO is exactly 6 and 6 when it is larger: the depth is cut when time is
                 ' short and many lessons are left.
-                Define.gintSIKO = CShort(6 + CShort(Define.gintSIKO <= 3) + CShort(Define.gintSIKO <= 4) + CShort(Define.gintSIKO <= 5) + CShort(Define.gintSIKO <= 6))
+                Define.gintSIKO = 6 + CShort(Define.gintSIKO <= 3) + CShort(Define.gintSIKO <= 4) + CShort(Define.gintSIKO <= 5) + CShort(Define.gintSIKO <= 6)
             ElseIf Define.gintNOKORI < 10 AndAlso Define.gintNOKORI > 3 Then
                 Define.gintSIKO = TENAOSI.giSikoBAK
             ElseIf Define.gintNOKORI < 4 AndAlso Define.gintNOKORI > 0 Then
