@@ -15,7 +15,6 @@ Partial Module MainAndSub
         ' 授業を詰める
 
         Dim i, J, w, C, K, X As Integer
-        Dim BintJyugyo As Integer
         ' Index 0 holds the count of surviving entries in a cell, and indices 1..10 hold their
         ' positions.
         Dim ABCZAN(20) As Integer
@@ -32,8 +31,7 @@ Partial Module MainAndSub
         ReDim TranTBL(gintJyugyo + 1)
 
         Dim TranMax As Integer = gintJyugyo + 1
-        BintJyugyo = gintJyugyo
-        For I = 1 To BintJyugyo
+        For I = 1 To gintJyugyo
             ' When an old number exceeds the table's bound, the table grows so that number can be
             ' used as an index.
             If ClassSlots(I).intNum > TranMax Then
